@@ -1,0 +1,3 @@
+Partial Friend Class fGencalc
+	Inherits System.Windows.Forms.Form
+End Class
