@@ -1,7 +1,6 @@
 Imports VB = Microsoft.VisualBasic
 Module Module1
     Public Cfgdirfile As String
-    Public File() As String
 
 #Region " ComLine Subroutine "
     ''' <summary>

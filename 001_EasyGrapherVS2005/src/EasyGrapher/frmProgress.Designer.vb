@@ -1,4 +1,4 @@
-Namespace EasyGrapher
+Namespace EasyGrapherVS2005
 <Global.Microsoft.VisualBasic.CompilerServices.DesignerGenerated()> _
 Partial Class frmProgress
     Inherits System.Windows.Forms.Form

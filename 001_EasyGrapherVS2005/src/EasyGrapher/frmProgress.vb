@@ -1,4 +1,4 @@
-Namespace EasyGrapher
+Namespace EasyGrapherVS2005
 Public Class frmProgress
 
 

@@ -84,7 +84,7 @@ Friend Class frm5Splash
             g_num_measured_runs = 0
         End If
 
-        Dim graphDirectory As String = "C:\" & dssatVersion & "\Tools\EasyGrapher\"
+        Dim graphDirectory As String = Application.StartupPath & "\"
         Dim currentDirectory As String = Directory.GetCurrentDirectory()
         Dim DSSATroot As String = Directory.GetDirectoryRoot(currentDirectory)
         Dim summaryxls As String
@@ -99,8 +99,8 @@ Friend Class frm5Splash
             End If
 
             findDATAFile()
-            ' Without a label file, the example Data.CDE under
-            ' C:\DSSAT45\Tools\EasyGrapher\Example is used.
+            ' Without a label file, the example Data.CDE in the Example folder beside the program
+            ' is used.
             If str_CDEDir = "" Then
                 lblCurrent.Text = "Variable file (DATA.CDE) was not found."
                 If MessageBox.Show("Variable label file (DATA.CDE) is not found, variable code will be used for graph", _

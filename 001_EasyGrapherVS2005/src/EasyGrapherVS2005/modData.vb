@@ -15,10 +15,6 @@ Module modData
 #Region "Variables"
 
     Public g_Excel_appname As String = "EasyGrapher VS4.5"
-    Public rmse_Hash As Hashtable
-    Public e_Hash As Hashtable
-    Public ef_Hash As Hashtable
-    Public d_hash As Hashtable
     Public str_CDEDir As String
     Public g_objExcel As Excel.ApplicationClass
     Public g_objWorkBook As Excel.Workbook
@@ -112,7 +108,7 @@ Module modData
         ' three-character extension; the measured file is looked for in that folder. If the name
         ' is not word characters plus such an extension, the match fails and only the experiment
         ' file name is used.
-        Dim m As Match = Regex.Match(sim_data_filename, "(?<1>.*)(?<2>(?<=\\)\w+\.\w\w\w$)", RegexOptions.Compiled)
+        Dim m As Match = Regex.Match(sim_data_filename, "(?<1>.*)(?<2>(?<=[\\/])\w+\.\w\w\w$)", RegexOptions.Compiled)
         exp_data_filename = m.Groups(1).Value & g_Simulation_hash("expfile_name").ToString
 
         frm5Splash.lblCurrent.Text = "Writing Measured data to Excel"
@@ -542,9 +538,9 @@ Module modData
 
                                     ' Pairing is a substring test on year followed by day of year.
                                     ' For example "1998" & "120" gives "1998120", which contains a
-                                    ' measured date "98120". Here the day is not zero-padded, so
-                                    ' day "45" gives "199845".
-                                    If (sim_year(sim_index) & sim_final_list(sim_index)).Contains(date_list(val_ctr)) Then
+                                    ' measured date "98120". The day is zero-padded to three
+                                    ' digits, so day "45" gives "1998045".
+                                    If (sim_year(sim_index) & sim_final_list(sim_index).PadLeft(3, "0"c)).Contains(date_list(val_ctr)) Then
 
                                         cell_zero = DirectCast(DirectCast(DirectCast(g_Simulation_hash(_title), Hashtable).Item(_run), Hashtable).Item("value_list"), List(Of String))(sim_index)
                                         cell_one = DirectCast(DirectCast(DirectCast(g_Empirical_hash(_title), SortedList).Item(_run), Hashtable).Item("value_list"), List(Of String))(val_ctr)
@@ -2107,7 +2103,7 @@ Module modData
         If Not App Is Nothing Then
             App.Visible = True
 
-            If Not App.Workbooks Is Nothing Then
+            If Not App.Workbooks Is Nothing And System.Runtime.InteropServices.Marshal.IsComObject(App) Then
                 For Each awb In App.Workbooks
                     For Each aws In awb.Worksheets
                         ws_refcount = System.Runtime.InteropServices.Marshal.ReleaseComObject(aws)

@@ -813,7 +813,7 @@ Module modGraphics
 
                 ' Dates are read as YYDDD, or as YDDD when the leading zero of the year was
                 ' dropped.
-                DAS_list(j) = (Val(decadeYear) - Val(currentmonth)) Mod 100 * 365 + (Val(add) - Val(currentday)) + Val(coords_si)
+                DAS_list(j) = ((Val(decadeYear) - Val(currentmonth)) Mod 100) * 365 + (Val(add) - Val(currentday)) + Val(coords_si)
 
             Next
             objcurrentseries.XValues = DAS_list
@@ -1132,6 +1132,7 @@ L0:
 #End Region
 
     Public Sub Raise_Excel(Optional ByVal handle As Long = 0)
+        On Error Resume Next
         Dim hwnd As IntPtr
         If handle = 0 Then
             ' A unique caption lets FindWindow, with Excel's main window class "XLMAIN", find this

@@ -51,7 +51,7 @@ Module modStatistics
                                 dataY.Add(CType(CType(CType(g_Correlated_hash(var_name_str), Hashtable)(orig_run_name), Hashtable)("simulated_list"), List(Of Double))(index_run))
                             Next
                         Catch ex As Exception
-                            frm8Select.chkRUNbox.SetItemCheckState(CInt(g_inv_run_to_label(orig_run_name).ToString.Substring(4)) - 1, CheckState.Unchecked)
+                            frm8Select.chkRUNbox.SetItemCheckState(CInt(orig_run_name.Substring(4)) - 1, CheckState.Unchecked)
                             Exit For
                         End Try
                     Next
