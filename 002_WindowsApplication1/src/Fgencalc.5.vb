@@ -71,8 +71,8 @@ Partial Friend Class fGencalc
             ' slashes are at 3 and 11, giving "C:\DSSAT45".
             Configdir = Mid(Appdir, 1, Slashpos(2) - 1)
         End If
-        ' With no backslash at all, Configdir stays a single blank.
-        If Slashnum = 1 Then Configdir = Appdir
+        ' With one backslash, or none at all (a Linux folder), Configdir is Appdir itself.
+        If Slashnum <= 1 Then Configdir = Appdir
  
         PrintLine(11, "   Configuration dir. " & Configdir)
 
@@ -153,7 +153,8 @@ Partial Friend Class fGencalc
         End If
         PrintLine(11, "   Returned from initialization subroutine.")
 
-        Dim Info As New System.IO.FileInfo(Ieditor)
+        ' Trimmed, as Windows drops the trailing blank from a path; Linux keeps it.
+        Dim Info As New System.IO.FileInfo(Trim(Ieditor))
         ' The trailing blank in "Notepad " lets Ieditor be joined straight to the log path as a
         ' command line when the log is opened. This test matches only the unchanged default.
         If Ieditor = "Notepad " Then
@@ -313,6 +314,7 @@ Partial Friend Class fGencalc
         If Expnum > 1 Then
             Lenx = Len(Trim(Exp(2)))
             MenuItem38.Text = Mid(Exp(2), Lenx - 11, 8) & Mid(Exp(2), Lenx - 2, 2)
+            MenuItem38.Visible = True
         Else
             MenuItem38.Visible = False
         End If
@@ -321,6 +323,7 @@ Partial Friend Class fGencalc
         If Expnum > 2 Then
             Lenx = Len(Trim(Exp(3)))
             MenuItem43.Text = Mid(Exp(3), Lenx - 11, 8) & Mid(Exp(3), Lenx - 2, 2)
+            MenuItem43.Visible = True
         Else
             MenuItem43.Visible = False
         End If
@@ -328,6 +331,7 @@ Partial Friend Class fGencalc
         If Expnum > 3 Then
             Lenx = Len(Trim(Exp(4)))
             MenuItem46.Text = Mid(Exp(4), Lenx - 11, 8) & Mid(Exp(4), Lenx - 2, 2)
+            MenuItem46.Visible = True
         Else
             MenuItem46.Visible = False
         End If
@@ -508,6 +512,9 @@ Label1:
             End If
         End If
         Refresh()
+        ' Mono throws (NullReferenceException) when a form with a menu closes from its Load event, so
+        ' the menu is taken off first.
+        Me.Menu = Nothing
         Me.Close()
 
 ' Only a successful start-up reaches here, and it closes just the log.

@@ -176,9 +176,9 @@ NextFarDsn:
             Tmp = LineInput(10)
 
             If Left(Tmp, 1) <> "!" Then
-                ' Only lines with ":\" at characters 2-3, a drive-rooted path, count as
-                ' experiment-treatment combinations.
-                If Mid(Tmp, 2, 2) = ":\" Then
+                ' Only lines with ":\" at characters 2-3, a drive-rooted path, or starting with "/"
+                ' or "./", a Linux path, count as experiment-treatment combinations.
+                If Mid(Tmp, 2, 2) = ":\" Or Left(Tmp, 1) = "/" Or Left(Tmp, 2) = "./" Then
                     ' Xfilenum stops at 999 while Xfilenumtot keeps counting, so later lines
                     ' overwrite Tchoice(999).
                     If Xfilenum < 999 Then
@@ -201,8 +201,8 @@ NextFarDsn:
                     l = Len(LTrim(RTrim(Echoice(1))))
                     'Find "\" in DSSAT path directory:treatmentnumber/section number
                     For k = 1 To l
-                        If Mid(Echoice(1), k, 1) = "\" Then
-                            ' m ends as the position of the last backslash.
+                        If Mid(Echoice(1), k, 1) = "\" Or Mid(Echoice(1), k, 1) = "/" Then
+                            ' m ends as the position of the last backslash or slash.
                             m = k			'Find start of treatment number/section number in path/filename
                         End If
                     Next k
@@ -228,9 +228,9 @@ EndtrtChk:
                 PrintLine(11, "    Total experiment-treatment combinations: " & Xfilenumtot)
                 PrintLine(11, "   Closing file 10 " + File(1))
             End If
-            FileClose(10)
 
         End If
+        FileClose(10)
     End Sub
 
 

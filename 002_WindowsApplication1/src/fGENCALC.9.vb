@@ -17,9 +17,9 @@ Partial Friend Class fGencalc
 		PrintLine(11, "   " & "Opening file 30 " & GENCALC2RSR)
 		' Opening in Append mode creates the file if it is missing, so the Input open below cannot
 		' fail on a missing file.
-		FileOpen(30, "Gencalc2.rsr", OpenMode.Append)
+		FileOpen(30, GENCALC2RSR, OpenMode.Append)
 		FileClose(30)
-		FileOpen(30, "Gencalc2.rsr", OpenMode.Input)
+		FileOpen(30, GENCALC2RSR, OpenMode.Input)
 		' EOF at the start means the file is empty, and a missing file has just been created
 		' empty, so both cases count as not present.
 		If EOF(30) Then

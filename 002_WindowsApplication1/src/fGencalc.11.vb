@@ -74,10 +74,8 @@ Partial Friend Class fGencalc
         ' Repaint now, because the Shell call below blocks the form until the simulator exits.
         Me.Refresh()
 
-        ' Wait is True, so every output file read below is complete before it is checked.
-        Response = Shell(Simulate, AppWinStyle.MinimizedNoFocus, True)
-
-        ' With Namecheck "N", no output file is checked and the menu items are left unchanged.
+        ' With Namecheck "N", the model is not run, no output file is checked and the menu items
+        ' are left unchanged.
         If Namecheck = "N" Then
             PrintLine(11, "  CHECK runs aborted.")
             TbxWorking.Visible = False
@@ -85,6 +83,9 @@ Partial Friend Class fGencalc
             FileClose(11)
             Exit Sub
         End If
+
+        ' Wait is True, so every output file read below is complete before it is checked.
+        Response = Shell(Simulate, AppWinStyle.MinimizedNoFocus, True)
 
         ListBox1.Visible = False
         Label4.Visible = False

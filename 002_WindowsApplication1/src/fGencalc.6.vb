@@ -120,18 +120,21 @@ Partial Friend Class fGencalc
         If Expnum > 1 Then
             Lenx = Len(Trim(Exp(2)))
             MenuItem38.Text = Mid$(Exp(2), Lenx - 11, 8) & Mid$(Exp(2), Lenx - 2, 2)
+            MenuItem38.Visible = True
         Else
             MenuItem38.Visible = False
         End If
         If Expnum > 2 Then
             Lenx = Len(Trim(Exp(3)))
             MenuItem43.Text = Mid$(Exp(3), Lenx - 11, 8) & Mid$(Exp(3), Lenx - 2, 2)
+            MenuItem43.Visible = True
         Else
             MenuItem43.Visible = False
         End If
         If Expnum > 3 Then
             Lenx = Len(Trim(Exp(4)))
             MenuItem46.Text = Mid$(Exp(4), Lenx - 11, 8) & Mid$(Exp(4), Lenx - 2, 2)
+            MenuItem46.Visible = True
         Else
             MenuItem46.Visible = False
         End If

@@ -1,0 +1,124 @@
+Imports System.Windows.Forms
+
+''' <summary>
+''' The jobs of the main window, on the sample inputs: the program started as a user starts it, the
+''' other jobs through the window's menu items.
+''' </summary>
+Public Class JobTests
+    Implements IDisposable
+
+    Public Sub Dispose() Implements IDisposable.Dispose
+        Cleanup()
+    End Sub
+
+    <Fact>
+    Public Sub StartInitializesFromTheSampleInputs()
+        Dim Program As Process = Nothing
+        Dim Log As String = Launch(NewFolder(True), "INITIALIZATION completed.", Program)
+        Dim Running As Boolean = Not Program.HasExited
+        If Running Then Program.Kill()
+        Assert.True(Running)
+        Assert.Contains("INITIALIZATION completed.", Log)
+        Assert.Contains("Argument 1  SAMPLE.MZB", Log)
+        Assert.Contains("Cultivar name      MCCURDY 84AA", Log)
+        Assert.Contains("Total experiments: 2", Log)
+        Assert.Contains("Runs per set       10", Log)
+    End Sub
+
+    <Fact>
+    Public Sub StartStopsAtAnEmptyRulesFile()
+        Dim Program As Process = Nothing
+        Dim Dir As String = NewFolder(True)
+        IO.File.WriteAllText(Path.Combine(Dir, "GENCALC2.RUL"), "")
+        Dim Log As String = Launch(Dir, "Opening file 20", Program)
+        ' The message box that reports the missing rules holds the program before initialization.
+        Threading.Thread.Sleep(3000)
+        Dim Waiting As Boolean = Not Program.HasExited
+        If Waiting Then Program.Kill()
+        Assert.True(Waiting)
+        Assert.Contains("Checking if Rules file exists.", Log)
+        Assert.DoesNotContain("Initialization subroutine started.", IO.File.ReadAllText(Path.Combine(Dir, "GENCALC2.LOG")))
+    End Sub
+
+    <Fact>
+    Public Sub CheckRunsTheModelForEachBatchEntry()
+        Dim Form As fGencalc = Start()
+        Form.MenuItem27.PerformClick()
+        Assert.Contains("Check runs completed successfully.", ReadLog())
+        Assert.Contains("experiment/treatment combinations (3)", ReadLog())
+        Assert.Contains("   1 UFGA8201MZ     1  0 MZ   140   149   215   229", IO.File.ReadAllText("Evaluate.out"))
+        Assert.False(IO.File.Exists("Error.out"))
+    End Sub
+
+    <Fact>
+    Public Sub FileMenusOpenTheirFilesInTheEditor()
+        Dim Form As fGencalc = Start()
+        For Each Item As MenuItem In {Form.MenuItem5, Form.MenuItem12, Form.MenuItem11, Form.MenuItem14, Form.MenuItem84, Form.MenuItem6, Form.MenuItem40, Form.MenuItem42}
+            Item.PerformClick()
+        Next
+        Dim Log As String = ReadLog()
+        For Each Done As String In {"Loading of CONFIGURATION file completed.", "Loading of CONTROL file completed.", "Loading of BATCH file completed.",
+                                    "Loading of CULTIVAR file completed.", "Loading of RULES file completed.", "Loading of the ABOUT file completed.",
+                                    "Loading ./UFGA8201.MZX", "Loading ./UFGA8202.MZA completed."}
+            Assert.Contains(Done, Log)
+        Next
+    End Sub
+
+    <Fact>
+    Public Sub ExperimentsListOpensDetailsAndData()
+        Dim Main As fGencalc = Start()
+        IO.File.Copy(Path.Combine(Data, "ELEVEN.MZB"), "SAMPLE.MZB", True)
+        Main.MenuItem86.PerformClick()
+        Assert.True(Main.MenuItem68.Visible)
+        Assert.False(Main.MenuItem36.Visible)
+        Dim Names As New List(Of String)
+        Dim Responses As New List(Of Object)
+        ' Acts as the user in the modal list: highlights the last experiment, edits its details and
+        ' data, then closes the list.
+        Dim User As New Timer With {.Interval = 200}
+        AddHandler User.Tick, Sub()
+                                  For Each Open As Form In Application.OpenForms
+                                      Dim List As Form2 = TryCast(Open, Form2)
+                                      If List Is Nothing Then Continue For
+                                      User.Stop()
+                                      For Each Name As Object In List.ListBox1.Items
+                                          Names.Add(Name)
+                                      Next
+                                      List.ListBox1.SelectedIndex = 10
+                                      List.MenuItem1.PerformClick()
+                                      Responses.Add(Response)
+                                      List.MenuItem2.PerformClick()
+                                      Responses.Add(Response)
+                                      List.Close()
+                                      Exit For
+                                  Next
+                              End Sub
+        User.Start()
+        Main.MenuItem68.PerformClick()
+        Assert.Equal(11, Names.Count)
+        Assert.Equal("./EXPT0011MZ", Names(10))
+        Assert.Equal(New List(Of Object) From {0, 0}, Responses)
+    End Sub
+
+    <Fact>
+    Public Sub ReinitializeRereadsTheBatchFileAndExitRestoresTheFolder()
+        Dim Form As fGencalc = Start()
+        Dim Batch() As String = IO.File.ReadAllLines("SAMPLE.MZB")
+        IO.File.WriteAllLines("SAMPLE.MZB", Batch.Take(Batch.Length - 1))
+        Form.MenuItem86.PerformClick()
+        Assert.False(Form.MenuItem38.Visible)
+        IO.File.WriteAllLines("SAMPLE.MZB", Batch)
+        Form.MenuItem86.PerformClick()
+        Assert.True(Form.MenuItem38.Visible)
+        Assert.Equal("UFGA8201MZ", Form.MenuItem37.Text)
+        Assert.Equal("UFGA8202MZ", Form.MenuItem38.Text)
+        Assert.Equal("MCCURDY 84AA", Form.Text1.Text)
+        Assert.Equal("SAMPLE.MZB", Form.Text2.Text)
+        Assert.Equal("30", Form.tbxRuns.Text)
+        Assert.Contains("RE-INITIALIZATION completed.", ReadLog())
+        Dim Folder As String = Olddir
+        Form.MenuItem4.PerformClick()
+        Assert.Equal(Folder, CurDir())
+    End Sub
+
+End Class
