@@ -78,6 +78,46 @@ Public Class CalibrationTests
     End Sub
 
     <Fact>
+    Public Sub UpgradeReplacesTheCultivarLineAndKeepsTheOldOne()
+        Dim Form As fGencalc = Start()
+        fGencalc.DefInstance = Form
+        Dim Old() As String = IO.File.ReadAllLines(Genfile)
+        Form.MenuItem28.PerformClick()
+        Dim Boxes As List(Of String) = Answering(Sub() Form.MenuItem15.PerformClick(), Windows.Forms.DialogResult.Yes)
+        Assert.StartsWith("Will attempt to upgrade coefficients for cultivar IB0035 MCCURDY 84AA in file ", Assert.Single(Boxes))
+
+        ' IB0035 MCCURDY 84AA, the last line: the best line, then the old one commented out.
+        Dim Lines() As String = IO.File.ReadAllLines(Genfile)
+        Assert.Equal(Old.Take(Old.Length - 1), Lines.Take(Old.Length - 1))
+        Assert.Equal({Gcoeffstrbest, "!" & Mid(Old.Last(), 2)}, Lines.Skip(Old.Length - 1))
+        Assert.NotEqual(Old.Last(), Gcoeffstrbest)
+        Assert.Equal({"$CULTIVARS(BACKUP)" & Mid(Old(0), 11, 30)}.Concat(Old.Skip(1)), IO.File.ReadAllLines(Genfileb))
+        Assert.Contains("   Cultivar coefficients upgraded with run results", ReadLog())
+    End Sub
+
+    ' The checks before a run, each with the message box it shows; no model run follows.
+    <Theory>
+    <InlineData("No runs", "The run number required is zero! Maybe the rules for the crop were not found.")>
+    <InlineData("No cultivar", "Cultivar and/or ecotype file(s) not yet corrected and/or checked.")>
+    <InlineData("No model", "Model not found! Please check the configuration file")>
+    Public Sub RunStopsBeforeRunningWhenItCannotRun(ByVal Fault As String, ByVal Message As String)
+        Dim Form As fGencalc = Start()
+        Select Case Fault
+            Case "No runs" ' the crop's rules section holds no rule
+                IO.File.WriteAllLines(Gcrules, IO.File.ReadAllLines(Gcrules).TakeWhile(Function(L) Left(L, 5) <> "@RULE").Concat({"@RULE TARGET          STEPS"}))
+            Case "No cultivar" ' the batch cultivar is not in the cultivar file
+                IO.File.WriteAllText("SAMPLE.MZB", IO.File.ReadAllText("SAMPLE.MZB").Replace("MZIB0035", "MZIB0099"))
+            Case "No model"
+                IO.File.Delete(Simulator)
+        End Select
+        Dim Boxes As List(Of String) = Answering(Sub() Form.MenuItem28.PerformClick(), Windows.Forms.DialogResult.OK)
+        Assert.StartsWith(Message, Assert.Single(Boxes))
+        Assert.EndsWith("  CALIBRATION runs aborted." & vbCrLf, ReadLog())
+        Assert.False(IO.File.Exists("Evaluate.out"))
+        Assert.False(IO.File.Exists("Gencalc2.cul"))
+    End Sub
+
+    <Fact>
     Public Sub AddDefaultWritesTheNewCultivar()
         Dim Form As fGencalc = Start()
         ' A cultivar the cultivar file lacks.

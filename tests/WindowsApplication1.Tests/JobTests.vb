@@ -30,14 +30,18 @@ Public Class JobTests
         Dim Program As Process = Nothing
         Dim Dir As String = NewFolder(True)
         IO.File.WriteAllText(Path.Combine(Dir, "GENCALC2.RUL"), "")
-        Dim Log As String = Launch(Dir, "Opening file 20", Program)
-        ' The message box that reports the missing rules holds the program before initialization.
-        Threading.Thread.Sleep(3000)
-        Dim Waiting As Boolean = Not Program.HasExited
-        If Waiting Then Program.Kill()
-        Assert.True(Waiting)
-        Assert.Contains("Checking if Rules file exists.", Log)
-        Assert.DoesNotContain("Initialization subroutine started.", IO.File.ReadAllText(Path.Combine(Dir, "GENCALC2.LOG")))
+        Launch(Dir, "Opening file 20", Program)
+        ' The user closes the message with Return and answers N(o) to the offer of the log.
+        Press(&HFF0D)
+        Press(Asc("n"))
+        Dim Closed As Boolean = Program.WaitForExit(10000)
+        If Not Closed Then Program.Kill()
+        Assert.True(Closed)
+        Dim Log As String = IO.File.ReadAllText(Path.Combine(Dir, "GENCALC2.LOG"))
+        Assert.Contains("    Rules file " & Dir & "\GENCALC2.RUL not found!", Log)
+        Assert.DoesNotContain("Initialization subroutine started.", Log)
+        ' The empty file is deleted.
+        Assert.False(IO.File.Exists(Path.Combine(Dir, "GENCALC2.RUL")))
     End Sub
 
     <Fact>
@@ -48,6 +52,26 @@ Public Class JobTests
         Assert.Contains("experiment/treatment combinations (3)", ReadLog())
         Assert.Contains("   1 UFGA8201MZ     1  0 MZ   140   149   215   229", IO.File.ReadAllText("Evaluate.out"))
         Assert.False(IO.File.Exists("Error.out"))
+    End Sub
+
+    <Fact>
+    Public Sub CheckReportsAndLogsAModelFailure()
+        Dim Form As fGencalc = Start()
+        ' A cultivar file whose header lacks P1, which the model needs.
+        IO.File.WriteAllText(Genfile, IO.File.ReadAllText(Genfile).Replace("    P1 ", "    Q1 "))
+        Dim Boxes As List(Of String) = Answering(Sub() Form.MenuItem27.PerformClick(), DialogResult.OK)
+        Assert.StartsWith("Some error in running the model during check runs!", Assert.Single(Boxes))
+        Assert.Contains("   The model error messages were: " & vbCrLf & "    Model stand-in failed: Coefficients P1 and P5 not found", ReadLog())
+        Assert.DoesNotContain("Check runs completed", ReadLog())
+    End Sub
+
+    <Fact>
+    Public Sub EditorMenuSaysAMissingFileIsNotPresent()
+        Dim Form As fGencalc = Start()
+        Dim Boxes As List(Of String) = Answering(Sub() Form.MenuItem82.PerformClick(), DialogResult.OK)
+        Assert.Equal({"Evaluate.out not present"}, Boxes)
+        Assert.Contains("    File not present", ReadLog())
+        Assert.Contains("  Attempt to load EVALUATE.OUT file from check or final run completed", ReadLog())
     End Sub
 
     <Fact>
