@@ -242,8 +242,10 @@ Friend Class frm5Splash
                 If (txtDotOut_FileName <> "") Then
                     Exit While
                 End If
-                ' Unsupported choices are reported and the dialog opens again.
+                ' Unsupported choices are reported and the dialog opens again, also after a batch
+                ' pick, which would otherwise repeat the same file forever.
                 MessageBox.Show("You have selected a file that is not supported. Please select another file.")
+                testPressed = False
             End While
         Else
             ' On re-graph, the flags cleared at the end of every run are set again by matching the
@@ -428,6 +430,9 @@ Friend Class frm5Splash
     End Sub
 
     Public Sub frm5Splash_Load(ByVal eventSender As System.Object, ByVal eventArgs As System.EventArgs) Handles Me.Load
+        ' Mono raises Load again whenever the form is shown after Hide or gets a new handle
+        ' (ShowInTaskbar); the form is set up, Excel started and the command line read only once.
+        If Not g_objExcel Is Nothing Then Exit Sub
         'UPGRADE_WARNING: Dependent statement may need to be enclosed in a block. Click for more: 'ms-help://MS.VSCC.v90/dv_commoner/local/redirect.htm?keyword="92AFD6AE-2CB6-403A-8B0E-2B636C1B18FA"'
         btnReGraph.Hide()
         Me.ControlBox = True
