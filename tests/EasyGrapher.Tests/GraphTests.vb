@@ -77,6 +77,30 @@ Public Class GraphTests
     End Sub
 
     <Fact>
+    Public Sub TFileWithoutRun1_EachMeasuredSeriesReadsItsOwnCellsAndStatisticsSkipOnlyRun1()
+        Dim file As String = Data("PlantGro3.OUT", "UFGA8202.MZT")
+        UiThread.Run(Sub()
+                         PickFile(file, Sub(sel)
+                                            Check(sel.chkVALUEbox, "Leaf area index (m2/m2)", "Tops weight (kg dm/ha)")
+                                            sel.btnSelectAllRun.PerformClick()
+                                            sel.btnGraph.PerformClick()
+                                        End Sub)
+
+                         ' Run 1 has no measured data: its measured series is empty, and the
+                         ' statistics of the first variable count the other two runs.
+                         Dim cwad As Excel.SeriesCollection = Chart("Chart3").SeriesCollection()
+                         Assert.Equal("measured " & cwad(3).Name, cwad(4).Name)
+                         Assert.Equal({160.0, 1850, 5000}, Numbers(cwad(4)))
+                         Assert.Equal({200.0, 2300, 6100}, Numbers(cwad(6)))
+                         Dim sim As Double() = {0.6, 2.9, 4.2, 0.8, 3.4, 5.0}
+                         Dim obs As Double() = {0.7, 2.8, 4.0, 0.9, 3.3, 4.8}
+                         Assert.Equal("LAI", Cell("XY-Graph-Data", "C9"))
+                         Assert.Equal(Math.Sqrt(sim.Zip(obs, Function(p, o) (o - p) ^ 2).Sum / 6), CDbl(Cell("XY-Graph-Data", "C10")), 9)
+                         Assert.Equal(6.0, CDbl(Cell("XY-Graph-Data", "C17")))
+                     End Sub)
+    End Sub
+
+    <Fact>
     Public Sub Summary_GraphsNewOutAgainstTreatAndDeletesItOnTheNextPick()
         Dim file As String = Data("Summary.OUT", "PlantGro.OUT")
         Dim made As String = file.Replace("Summary.OUT", "Summary_new.OUT")
@@ -162,11 +186,7 @@ Public Class GraphTests
                                         End Sub)
                          Dim first As Object = G.modData.g_objWorkBook
 
-                         ' Re-Graph shows after a graph whose file came through the dialog (Graph
-                         ' sets btnReGraph.Visible = Not testPressed); the pick above was a batch
-                         ' pick, so the button is shown here as that path shows it.
-                         Splash.Show()
-                         Splash.btnReGraph.Visible = True
+                         Assert.True(Splash.btnReGraph.Visible)
                          WhenSelectShown(Sub(sel)
                                              Check(sel.chkVALUEbox, "Tops weight (kg dm/ha)")
                                              sel.btnSelectAllRun.PerformClick()

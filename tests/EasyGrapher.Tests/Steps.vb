@@ -35,7 +35,6 @@ Module Steps
         Splash.ofdDataSelect.FileName = file
         Splash.testPressed = True
         Splash.btnNext.PerformClick()
-        Splash.testPressed = False
     End Sub
 
     ''' <summary>Runs onSelect the next time frm8Select is shown.</summary>

@@ -25,10 +25,6 @@ Public Class WindowTests
         UiThread.Run(Sub()
                          Dim afterSelectAllRun, afterSelectAll As Integer()
                          PickFile(file, Sub(sel)
-                                            ' From here on the state is the one a file picked
-                                            ' through the dialog gives (no batch mode), so Back
-                                            ' shows the start window again.
-                                            Splash.testPressed = False
                                             Answering(seen, Sub()
                                                                 sel.btnReset.PerformClick()
                                                                 sel.btnGraph.PerformClick()
@@ -112,6 +108,11 @@ Public Class WindowTests
                                              sel.btnGraph.PerformClick()
                                          End Sub)
                          input.btnNext.PerformClick()
+                         ' The result is shown as after a dialog pick, and Back returns to the
+                         ' start window as after such a pick.
+                         Dim shown As Boolean() = {G.modData.g_objExcel.Visible, Splash.Visible, Splash.btnNext.Enabled, Splash.btnReGraph.Visible}
+                         WhenSelectShown(Sub(sel) sel.btnBack.PerformClick())
+                         input.btnNext.PerformClick()
                          ' Later tests get fresh forms (Re-Graph runs twice while frm7InputFile
                          ' holds a file name).
                          input.Dispose()
@@ -121,6 +122,9 @@ Public Class WindowTests
                          Assert.Equal("LAI", CStr(Cell("CDE", "B6")).Trim)
                          Assert.Equal({"Chart2", "Time-Graph", "Simulated", "CDE", "Note"}, SheetNames())
                          Assert.Equal({0.6, 2.9, 4.2}, Numbers(G.modData.g_objWorkBook.Sheets("Chart2").SeriesCollection()(2)))
+                         Assert.Equal({True, True, True, True}, shown)
+                         Assert.True(Splash.Visible)
+                         Assert.True(Splash.btnNext.Enabled)
                      End Sub)
     End Sub
 End Class

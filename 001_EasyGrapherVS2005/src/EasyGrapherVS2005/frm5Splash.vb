@@ -247,6 +247,8 @@ Friend Class frm5Splash
                 MessageBox.Show("You have selected a file that is not supported. Please select another file.")
                 testPressed = False
             End While
+            ' The batch pick only skips the dialog; the rest runs as after a dialog pick.
+            testPressed = False
         Else
             ' On re-graph, the flags cleared at the end of every run are set again by matching the
             ' reused path against the temporary files.

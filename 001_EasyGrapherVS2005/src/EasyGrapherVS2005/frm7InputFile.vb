@@ -10,7 +10,6 @@ Public Class frm7InputFile
         frm5Splash.ofdDataSelect.FileName = txtDotOut_FileName.Text
         frm5Splash.testPressed = True
         frm5Splash.btnNext.PerformClick()
-        frm5Splash.testPressed = False
     End Sub
 End Class
 End Namespace

@@ -1309,7 +1309,9 @@ Module modData
             For col As Integer = 3 To field_ctr_max(_j)
                 Dim label As String
                 Dim ind_run_dict As New Hashtable
-                DictString.Append(ToAlpha(col) & i_begin.ToString & ":")
+                ' Each column starts afresh, so its first block holds no coordinates left from the
+                ' column or block before it.
+                DictString = New StringBuilder(ToAlpha(col) & i_begin.ToString & ":")
                 For row As Integer = i_begin To i_end
 
                     val_list.Add(Trim(final_array(row - 1, col - 1)))

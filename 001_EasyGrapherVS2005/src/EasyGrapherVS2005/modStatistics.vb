@@ -36,9 +36,9 @@ Module modStatistics
                 Dim ref_radios As CheckedListBox = frm8Select.getCheckBox
 
                 ' On the XY graph data sheet, only checked runs are used. A run whose lists can't
-                ' be read gets unchecked here.
+                ' be read gets unchecked here, and the loop goes on over a copy of the checked runs.
                 If CType(objDestinationWorkSheet, Excel._Worksheet).Name = "XY-Graph-Data" Then
-                    For Each orig_run_name As String In frm8Select.chkRUNbox.CheckedItems
+                    For Each orig_run_name As String In New ArrayList(frm8Select.chkRUNbox.CheckedItems)
                         orig_run_name = g_inv_run_to_label(orig_run_name).ToString
 
                         Dim index_run As Integer = 0
@@ -52,7 +52,6 @@ Module modStatistics
                             Next
                         Catch ex As Exception
                             frm8Select.chkRUNbox.SetItemCheckState(CInt(orig_run_name.Substring(4)) - 1, CheckState.Unchecked)
-                            Exit For
                         End Try
                     Next
                 Else
