@@ -182,7 +182,8 @@ Partial Module Module1
         If InStr(Atline, "ECO#") > 0 Then Gcstartadd = 6
         Gcnumstr = Mid(Gcoeffstr, 1, 30 + Gcstartadd)
 
-        'Ecotype coefficients, used when the ecotype file exists
+        'Ecotype coefficients, used when the ecotype file exists and is not empty (the menu
+        'probes leave an empty file behind)
         Ecoused = "N"
         Ecomissing = "N"
         Ecotype = ""
@@ -191,7 +192,7 @@ Partial Module Module1
         Atlineeco = ""
         Econum = 1
         If Gcstartadd > 0 Then Ecotype = Mid(Gcoeffstr, 31, 6)
-        If New System.IO.FileInfo(Ecofile).Exists Then
+        If New System.IO.FileInfo(Ecofile).Exists AndAlso New System.IO.FileInfo(Ecofile).Length > 0 Then
             Ecoused = "Y"
             FileOpen(10, Ecofile, OpenMode.Input)
             Do While Not EOF(10)

@@ -131,7 +131,7 @@ Partial Friend Class fGencalc
         End If
         PrintLine(11, "   Closing file 30 Evaluate(Old).out")
         FileClose(30)
-        Edit = Graph & Graphcfgev
+        Edit = Graph & Replace(Graphcfgev, ",Evaluate.out", ",Evaluate(Old).out")
         ' The full command line is logged before launch, so a failed start can be traced from the
         ' log.
         PrintLine(11, "   Command and arguments:")

@@ -117,6 +117,18 @@ Public Class CalibrationTests
         Assert.False(IO.File.Exists("Gencalc2.cul"))
     End Sub
 
+    ' The ecotype menu item, finding no ecotype file, leaves an empty one behind, which still counts
+    ' as no ecotype file.
+    <Fact>
+    Public Sub RunIsNotStoppedByTheEmptyEcotypeFileTheEcotypeMenuLeaves()
+        Dim Form As fGencalc = Start()
+        fGencalc.DefInstance = Form
+        Assert.Equal({Ecofile & " not present"}, Answering(Sub() Form.MenuItem20.PerformClick(), Windows.Forms.DialogResult.OK))
+        Form.MenuItem86.PerformClick()
+        Assert.Empty(Answering(Sub() Form.MenuItem28.PerformClick(), Windows.Forms.DialogResult.OK))
+        Assert.Contains("CALIBRATION runs completed.", ReadLog())
+    End Sub
+
     <Fact>
     Public Sub AddDefaultWritesTheNewCultivar()
         Dim Form As fGencalc = Start()
@@ -155,8 +167,10 @@ Public Class CalibrationTests
         ' The argument of part 001: the root folder with Data.CDE, the data folder and the file.
         Assert.Equal(CurDir() & "," & CurDir() & ",Evaluate.out", Graphcfgev)
         Assert.True(IO.File.Exists("Data.CDE"))
+        ' Evaluate.out, then Evaluate(Old).out of the original coefficients.
         For Each Item As Windows.Forms.MenuItem In {Form.MenuItem83, Form.MenuItem81}
             Item.PerformClick()
+            Dim Argument As String = If(Item Is Form.MenuItem83, Graphcfgev, CurDir() & "," & CurDir() & ",Evaluate(Old).out")
             ' Shell returns the process id; the command line shows once the new process has started.
             Dim Command As String = ""
             For Wait As Integer = 1 To 50
@@ -165,7 +179,7 @@ Public Class CalibrationTests
                 If Command.Contains("App.exe") Then Exit For
             Next
             Process.GetProcessById(CInt(Response)).Kill()
-            Assert.Contains(Path.Combine(CurDir(), "App.exe") & " " & Graphcfgev, Command.Replace("/./", "/"))
+            Assert.Contains(Path.Combine(CurDir(), "App.exe") & " " & Argument, Command.Replace("/./", "/"))
         Next
         Assert.Contains("Loading of plotting programme completed", ReadLog())
         Assert.Contains("Loading plotting programme completed.", ReadLog())
