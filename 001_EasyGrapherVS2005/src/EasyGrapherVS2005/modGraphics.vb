@@ -820,46 +820,10 @@ Module modGraphics
         Else
             Dim x_coords As String
             x_coords = g_Empirical_hash(x_var)(run_name)("coords")
-            ' For RUN_1, when the coordinates hold two colons, the part before the first colon is
-            ' dropped: "B3:B4:B12" becomes "B4:B12". With one colon, they are used unchanged.
-            If run_name.Equals("RUN_1") Then
-                Dim sx_end = ""
-                Dim add_range As Boolean = False
-                For l As Integer = 0 To x_coords.ToString.Length - 1
-                    If x_coords(l) = ":" And add_range = False Then
-                        sx_end = x_coords.Substring(l + 1)
-                        add_range = True
-                    ElseIf x_coords(l) = ":" And add_range = True Then
-                        x_coords = sx_end
-                        Exit For
-                    End If
-
-                Next
-
-
-            End If
             objcurrentseries.XValues = g_objWorkBook.Sheets("Measured").Range(x_coords)
         End If
 
         Dim y_coords As String = g_Empirical_hash(header)(run_name)("coords")
-        ' This is the same trimming as for the x coordinates.
-        If run_name.Equals("RUN_1") Then
-            Dim sx_end = ""
-            Dim add_range As Boolean = False
-            For l As Integer = 0 To y_coords.ToString.Length - 1
-                If y_coords(l) = ":" And add_range = False Then
-                    sx_end = y_coords.Substring(l + 1)
-                    add_range = True
-                ElseIf y_coords(l) = ":" And add_range = True Then
-                    y_coords = sx_end
-                    Exit For
-                End If
-
-            Next
-
-
-        End If
-
 
         objcurrentseries.Values = g_objWorkBook.Sheets("Measured").Range(y_coords)
 
