@@ -86,17 +86,40 @@ Public Class GraphTests
                                             sel.btnGraph.PerformClick()
                                         End Sub)
 
-                         ' Run 1 has no measured data: its measured series is empty, and the
+                         ' Run 1 has no measured data: it gets no measured series, and the
                          ' statistics of the first variable count the other two runs.
                          Dim cwad As Excel.SeriesCollection = Chart("Chart3").SeriesCollection()
-                         Assert.Equal("measured " & cwad(3).Name, cwad(4).Name)
-                         Assert.Equal({160.0, 1850, 5000}, Numbers(cwad(4)))
-                         Assert.Equal({200.0, 2300, 6100}, Numbers(cwad(6)))
+                         Assert.Equal("measured " & cwad(2).Name, cwad(3).Name)
+                         Assert.Equal({160.0, 1850, 5000}, Numbers(cwad(3)))
+                         Assert.Equal({200.0, 2300, 6100}, Numbers(cwad(5)))
                          Dim sim As Double() = {0.6, 2.9, 4.2, 0.8, 3.4, 5.0}
                          Dim obs As Double() = {0.7, 2.8, 4.0, 0.9, 3.3, 4.8}
                          Assert.Equal("LAI", Cell("XY-Graph-Data", "C9"))
                          Assert.Equal(Math.Sqrt(sim.Zip(obs, Function(p, o) (o - p) ^ 2).Sum / 6), CDbl(Cell("XY-Graph-Data", "C10")), 9)
                          Assert.Equal(6.0, CDbl(Cell("XY-Graph-Data", "C17")))
+                     End Sub)
+    End Sub
+
+    <Fact>
+    Public Sub TFileBlocksOfUnequalLength_XyGraphDataKeepsEveryPairAndPlotsMeasuredAgainstSimulated()
+        Dim file As String = Data("PlantGro.OUT")
+        IO.File.WriteAllLines(Path.Combine(Path.GetDirectoryName(file), "UFGA8201.MZT"), {
+            "*EXP.DATA (T): UFGA8201MZ", "", "@TRNO DATE  LAID",
+            "    1 82300  0.45", "    1 82340  2.00", "    1 83020  3.10",
+            "    2 82300  0.70", "    2 82340  2.80", "    2 83020  4.00",
+            "@TRNO DATE  CWAD", "    1 83020  4100", "    2 83020  5000"})
+        UiThread.Run(Sub()
+                         PickFile(file, Sub(sel)
+                                            Check(sel.chkVALUEbox, "Leaf area index (m2/m2)")
+                                            sel.btnSelectAllRun.PerformClick()
+                                            sel.btnGraph.PerformClick()
+                                        End Sub)
+
+                         ' LAI's six pairs run to row 8, below the last variable's (CWAD) two.
+                         Assert.Equal(4.0, Cell("XY-Graph-Data", "C8"))
+                         Dim lai As Excel.Series = G.modData.g_objWorkBook.Sheets("XY-Graph").ChartObjects(1).Chart.SeriesCollection()(1)
+                         Assert.Equal({0.5, 2.1, 3.0, 0.6, 2.9, 4.2}, Numbers(lai, x:=True))
+                         Assert.Equal({0.45, 2.0, 3.1, 0.7, 2.8, 4.0}, Numbers(lai))
                      End Sub)
     End Sub
 
@@ -140,6 +163,8 @@ Public Class GraphTests
                          Assert.Equal({"ADATS", "HWAMS"}, simulated)
                          Assert.Equal({"ADATM", "HWAMM"}, measured)
                          Assert.Equal({"Chart3", "Chart2", "XY-Graph", "Evaluate", "CDE", "Note"}, SheetNames())
+                         ' The third row's experiment UFGA0501 is of 2005.
+                         Assert.Equal({1982.0, 1982, 2005}, Enumerable.Range(8, 3).Select(Function(r) CDbl(Cell("Evaluate", "A" & r))))
                          Dim rmse As Double = Math.Round(Math.Sqrt(((96 - 98) ^ 2 + (100 - 101) ^ 2 + (90 - 94) ^ 2) / 3), 2)
                          Assert.Equal({"RMSE =", "E =", "EF =", "D ="}, Enumerable.Range(13, 4).Select(Function(r) Cell("Evaluate", "E" & r)))
                          Assert.Equal(rmse, CDbl(Cell("Evaluate", "F13")))

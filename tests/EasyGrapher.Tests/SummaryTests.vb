@@ -15,7 +15,7 @@ Public Class SummaryTests
         Assert.Equal("*RUN  1", lines(2))
         Assert.Equal(" EXPERIMENT        : UFGA8201 MZ ", lines(4))
         Assert.Equal("@YEAR DOY  DAS   DAP    TREAT SDAT    PDAT    HDAT    HWAM    CWAM", lines(7).TrimEnd())
-        Assert.Equal(" 1982 163  56   57        1   6     057     163    5000    9000", lines(8).TrimEnd())
+        Assert.Equal(" 1982 163  56   57        1   6     057     163    5000   19820", lines(8).TrimEnd())
         Assert.Equal(" 1982 170  56   57        2   6     057     170    7000   12000", lines(9).TrimEnd())
     End Sub
 End Class

@@ -12,8 +12,8 @@ Public Class classStringSorting : Implements System.Collections.IComparer
 
     Public Function MyFunc(ByVal x As Object, ByVal y As Object) As Integer
 
-        ' A numeric value becomes a string with no letters, so the pattern finds no match and both
-        ' of its groups come back empty.
+        ' A numeric value becomes a string with no letters; the letter group may be empty, so the
+        ' number still lands in the num group.
         If IsNumeric(x) Then
             Dim qx As Double = CDbl(x)
             x = qx.ToString
@@ -25,7 +25,7 @@ Public Class classStringSorting : Implements System.Collections.IComparer
 
         If TypeOf (x) Is System.String And TypeOf (y) Is System.String Then
 
-            Dim rxAlphaNum As New Text.RegularExpressions.Regex("(?<alpha>[a-zA-Z]+)([_ -.]*)(?<num>[0-9.]*)", Text.RegularExpressions.RegexOptions.Compiled)
+            Dim rxAlphaNum As New Text.RegularExpressions.Regex("(?<alpha>[a-zA-Z]*)([_ -.]*)(?<num>[0-9.]*)", Text.RegularExpressions.RegexOptions.Compiled)
             Dim m1 As Text.RegularExpressions.Match = rxAlphaNum.Match(CType(x, String))
             Dim alpha1 As Text.RegularExpressions.Group = m1.Groups("alpha")
             Dim n1 As Text.RegularExpressions.Group = m1.Groups("num")
@@ -44,8 +44,8 @@ Public Class classStringSorting : Implements System.Collections.IComparer
             ElseIf (a = b) Then
                 result = 0
             Else
-                Dim iValA As Double = Double.Parse(a)
-                Dim iValB As Double = Double.Parse(b)
+                Dim iValA As Double = Val(a)
+                Dim iValB As Double = Val(b)
                 If iValA > iValB Then result = 1
                 If iValA < iValB Then result = -1
                 If iValA = iValB Then result = 0

@@ -38,6 +38,7 @@ Public Class frm4Summary
         For i As Integer = 0 To codeList.Count - 1
             e.Graphics.DrawString(codeList(i), codeFont, System.Drawing.Brushes.Black, 20.0F, 15 * (i + 1))
         Next i
+        codeFont.Dispose()
     End Sub
 
 

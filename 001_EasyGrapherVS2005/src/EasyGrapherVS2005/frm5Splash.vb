@@ -585,142 +585,148 @@ Friend Class frm5Splash
         Dim i As Integer
         Dim j As Integer
 
-        'Finding the number of runs
-        index = 0
-        line = oldFileReader.ReadLine
-        ' Takes the 8 characters starting two after the first colon as the experiment name and the
-        ' next 2 as its number. With the colon at column 10, these are columns 12–19 and 20–21.
-        For TotalDas = 1 To line.Length
-            ' name of experiment file
-            'UPGRADE_WARNING: Couldn't resolve default property of object Mid(). Click for more: 'ms-help://MS.VSCC.v90/dv_commoner/local/redirect.htm?keyword="6B35FFD5-8C3C-478E-82D7-932D2C1229DC"'
-            If Mid(line, TotalDas, 1) = ":" Then
-                'UPGRADE_WARNING: Couldn't resolve default property of object Mid(). Click for more: 'ms-help://MS.VSCC.v90/dv_commoner/local/redirect.htm?keyword="6B35FFD5-8C3C-478E-82D7-932D2C1229DC"'
-                ExpName = Mid(line, TotalDas + 2, 8)
-                'UPGRADE_WARNING: Couldn't resolve default property of object Mid(). Click for more: 'ms-help://MS.VSCC.v90/dv_commoner/local/redirect.htm?keyword="6B35FFD5-8C3C-478E-82D7-932D2C1229DC"'
-                ExpNo = Mid(line, TotalDas + 10, 2)
-                Exit For
-            End If
-        Next
-        'UPGRADE_WARNING: Couldn't resolve default property of object newFileWriter. Click for more: 'ms-help://MS.VSCC.v90/dv_commoner/local/redirect.htm?keyword="6A50421D-15FE-4896-8A1B-2EC21E9037B2"'
-        newFileWriter.WriteLine(line)
-        'UPGRADE_WARNING: Couldn't resolve default property of object newFileWriter. Click for more: 'ms-help://MS.VSCC.v90/dv_commoner/local/redirect.htm?keyword="6A50421D-15FE-4896-8A1B-2EC21E9037B2"'
-        newFileWriter.WriteLine()     ' WritLine() for a blank line.
-        'UPGRADE_WARNING: Couldn't resolve default property of object newFileWriter. Click for more: 'ms-help://MS.VSCC.v90/dv_commoner/local/redirect.htm?keyword="6A50421D-15FE-4896-8A1B-2EC21E9037B2"'
-        newFileWriter.WriteLine("*RUN  1")
-        'UPGRADE_WARNING: Couldn't resolve default property of object newFileWriter. Click for more: 'ms-help://MS.VSCC.v90/dv_commoner/local/redirect.htm?keyword="6A50421D-15FE-4896-8A1B-2EC21E9037B2"'
-        newFileWriter.WriteLine("")
-        'UPGRADE_WARNING: Couldn't resolve default property of object newFileWriter. Click for more: 'ms-help://MS.VSCC.v90/dv_commoner/local/redirect.htm?keyword="6A50421D-15FE-4896-8A1B-2EC21E9037B2"'
-        newFileWriter.WriteLine(" EXPERIMENT        : " & ExpName & " " & ExpNo & " ")
-        'UPGRADE_WARNING: Couldn't resolve default property of object newFileWriter. Click for more: 'ms-help://MS.VSCC.v90/dv_commoner/local/redirect.htm?keyword="6A50421D-15FE-4896-8A1B-2EC21E9037B2"'
-        newFileWriter.WriteLine()
-        ' The second line is skipped and the third is copied; the fourth holds the column labels.
-        oldFileReader.ReadLine()
-        'UPGRADE_WARNING: Couldn't resolve default property of object newFileWriter. Click for more: 'ms-help://MS.VSCC.v90/dv_commoner/local/redirect.htm?keyword="6A50421D-15FE-4896-8A1B-2EC21E9037B2"'
-        newFileWriter.WriteLine(oldFileReader.ReadLine())
-        ' All column positions below are measured in this original label line.
-        WholeLine = oldFileReader.ReadLine()
-        ' Counts only the data rows after the labels. index is the row count, and the arrays use
-        ' slots 1 to index.
-        Do While Not oldFileReader.EndOfStream
+        Try
+            'Finding the number of runs
+            index = 0
             line = oldFileReader.ReadLine
-            index = index + 1
-        Loop
-        oldFileReader.Close()
-        'this is just a way of counting the total number of lines
-        oldFileReader = New System.IO.StreamReader(oldFile)
-        ' Reopened to read from the top; skipping four lines puts the reader on the first data
-        ' row.
-        For i = 1 To 4
-            oldFileReader.ReadLine()
-        Next
-
-        'UPGRADE_WARNING: Lower bound of array lines was changed from 1 to 0. Click for more: 'ms-help://MS.VSCC.v90/dv_commoner/local/redirect.htm?keyword="0F1C9BE1-AEA8-40B2-A4DD-4158A4BA87EC"'
-        Dim lines(index) As String
-        'UPGRADE_WARNING: Lower bound of array DAP was changed from 1 to 0. Click for more: 'ms-help://MS.VSCC.v90/dv_commoner/local/redirect.htm?keyword="0F1C9BE1-AEA8-40B2-A4DD-4158A4BA87EC"'
-        'UPGRADE_WARNING: Lower bound of array MAT was changed from 1 to 0. Click for more: 'ms-help://MS.VSCC.v90/dv_commoner/local/redirect.htm?keyword="0F1C9BE1-AEA8-40B2-A4DD-4158A4BA87EC"'
-        'UPGRADE_WARNING: Lower bound of array Runnum was changed from 1 to 0. Click for more: 'ms-help://MS.VSCC.v90/dv_commoner/local/redirect.htm?keyword="0F1C9BE1-AEA8-40B2-A4DD-4158A4BA87EC"'
-        ReDim DAP(index), YEARS(index), MAT(index), Runnum(index)
-        ' InStr positions are 1-based and 0 when a label is missing.
-        lpos = InStr(WholeLine, "PDAT")
-        HDATLoc = InStr(WholeLine, "HDAT")
-        SDATLoc = InStr(WholeLine, "SDAT")
-        TNAMLoc = InStr(WholeLine, "TNAM")
-        'now to remove the spaces by using underscores
-        For TotalDas = TNAMLoc + 5 To WholeLine.Length
-            If Not (Mid(WholeLine, TotalDas, 1) = " ") Then
-                AdjustedColHeader = TotalDas
-                Exit For
-            End If
-        Next
-
-        ' Now, trying to shorten Year DOY DAS      DAP to YEAR DOY DAS   DAP
-        ' And then after that, chop off the treatment name column between
-        ' TNAM
-        '
-        ' Revising DAP column in Summary
-
-        WholeLine = "@YEAR DOY  DAS   DAP    " & Mid(WholeLine, 5)
-        ' The new prefix is 24 characters and replaces the first 4, so every original column moves
-        ' 20 to the right and SDATLoc+20 is where SDAT now starts. Header columns from 31 up to
-        ' that point are dropped.
-        WholeLine = Mid(WholeLine, 1, 30) + Mid(WholeLine, SDATLoc + 20)
-        WholeLine = Replace(WholeLine, "RUNNO", "TREAT")
-
-        newFileWriter.WriteLine(WholeLine)
-
-        For TotalDas = 1 To index
-            'Read crop model's summary output file.
-            lines(TotalDas) = oldFileReader.ReadLine
-
-            ' Each value is the last three of the four characters starting at its header's column.
-            Runnum(TotalDas) = CInt(Microsoft.VisualBasic.Right(Mid(lines(TotalDas), SDATLoc, 4), 3))
-            DAP(TotalDas) = CInt(Microsoft.VisualBasic.Right(Mid(lines(TotalDas), lpos, 4), 3))
-            ' HDAT is read as a seven-digit field starting three columns left of its header. The
-            ' first four digits give the year and the last three give MAT; for example, 1982110
-            ' gives 1982 and 110.
-            MAT(TotalDas) = CInt(Microsoft.VisualBasic.Right(Mid(lines(TotalDas), HDATLoc, 4), 3))
-            YEARS(TotalDas) = CInt(Microsoft.VisualBasic.Left(Mid(lines(TotalDas), HDATLoc - 3, 7), 4))
-
-            For j = TNAMLoc To (AdjustedColHeader)
-                ' Spaces inside the treatment name become underscores so the name stays one field.
-                ' The scan stops at the first double space, a tab, or one column before the next
-                ' header, and only that span is rewritten, e.g. "Low N  " becomes "Low_N  ".
-                If Mid(lines(TotalDas), j, 2) = "  " Or Mid(lines(TotalDas), j, 1) = Chr(9) Or j = AdjustedColHeader - 1 Then
-                    Mid(lines(TotalDas), TNAMLoc, j - TNAMLoc) = Replace(lines(TotalDas), " ", "_", TNAMLoc, j - TNAMLoc)
+            ' Takes the 8 characters starting two after the first colon as the experiment name and the
+            ' next 2 as its number. With the colon at column 10, these are columns 12–19 and 20–21.
+            For TotalDas = 1 To line.Length
+                ' name of experiment file
+                'UPGRADE_WARNING: Couldn't resolve default property of object Mid(). Click for more: 'ms-help://MS.VSCC.v90/dv_commoner/local/redirect.htm?keyword="6B35FFD5-8C3C-478E-82D7-932D2C1229DC"'
+                If Mid(line, TotalDas, 1) = ":" Then
+                    'UPGRADE_WARNING: Couldn't resolve default property of object Mid(). Click for more: 'ms-help://MS.VSCC.v90/dv_commoner/local/redirect.htm?keyword="6B35FFD5-8C3C-478E-82D7-932D2C1229DC"'
+                    ExpName = Mid(line, TotalDas + 2, 8)
+                    'UPGRADE_WARNING: Couldn't resolve default property of object Mid(). Click for more: 'ms-help://MS.VSCC.v90/dv_commoner/local/redirect.htm?keyword="6B35FFD5-8C3C-478E-82D7-932D2C1229DC"'
+                    ExpNo = Mid(line, TotalDas + 10, 2)
                     Exit For
                 End If
             Next
-            ' The procedure could produce an abnormal result when some
-            ' treatment names are devoid of spaces ofter get replaced
-            ' by "_". Therefore, it is very important to specify the end
-            '  of TNAM.
-        Next TotalDas
-        oldFileReader.Close()
-        oldFileReader.Dispose()
+            'UPGRADE_WARNING: Couldn't resolve default property of object newFileWriter. Click for more: 'ms-help://MS.VSCC.v90/dv_commoner/local/redirect.htm?keyword="6A50421D-15FE-4896-8A1B-2EC21E9037B2"'
+            newFileWriter.WriteLine(line)
+            'UPGRADE_WARNING: Couldn't resolve default property of object newFileWriter. Click for more: 'ms-help://MS.VSCC.v90/dv_commoner/local/redirect.htm?keyword="6A50421D-15FE-4896-8A1B-2EC21E9037B2"'
+            newFileWriter.WriteLine()     ' WritLine() for a blank line.
+            'UPGRADE_WARNING: Couldn't resolve default property of object newFileWriter. Click for more: 'ms-help://MS.VSCC.v90/dv_commoner/local/redirect.htm?keyword="6A50421D-15FE-4896-8A1B-2EC21E9037B2"'
+            newFileWriter.WriteLine("*RUN  1")
+            'UPGRADE_WARNING: Couldn't resolve default property of object newFileWriter. Click for more: 'ms-help://MS.VSCC.v90/dv_commoner/local/redirect.htm?keyword="6A50421D-15FE-4896-8A1B-2EC21E9037B2"'
+            newFileWriter.WriteLine("")
+            'UPGRADE_WARNING: Couldn't resolve default property of object newFileWriter. Click for more: 'ms-help://MS.VSCC.v90/dv_commoner/local/redirect.htm?keyword="6A50421D-15FE-4896-8A1B-2EC21E9037B2"'
+            newFileWriter.WriteLine(" EXPERIMENT        : " & ExpName & " " & ExpNo & " ")
+            'UPGRADE_WARNING: Couldn't resolve default property of object newFileWriter. Click for more: 'ms-help://MS.VSCC.v90/dv_commoner/local/redirect.htm?keyword="6A50421D-15FE-4896-8A1B-2EC21E9037B2"'
+            newFileWriter.WriteLine()
+            ' The second line is skipped and the third is copied; the fourth holds the column labels.
+            oldFileReader.ReadLine()
+            'UPGRADE_WARNING: Couldn't resolve default property of object newFileWriter. Click for more: 'ms-help://MS.VSCC.v90/dv_commoner/local/redirect.htm?keyword="6A50421D-15FE-4896-8A1B-2EC21E9037B2"'
+            newFileWriter.WriteLine(oldFileReader.ReadLine())
+            ' All column positions below are measured in this original label line.
+            WholeLine = oldFileReader.ReadLine()
+            ' Counts only the data rows after the labels. index is the row count, and the arrays use
+            ' slots 1 to index.
+            Do While Not oldFileReader.EndOfStream
+                line = oldFileReader.ReadLine
+                index = index + 1
+            Loop
+            oldFileReader.Close()
+            'this is just a way of counting the total number of lines
+            oldFileReader = New System.IO.StreamReader(oldFile)
+            ' Reopened to read from the top; skipping four lines puts the reader on the first data
+            ' row.
+            For i = 1 To 4
+                oldFileReader.ReadLine()
+            Next
 
-        '29th oct 2009
-        'Revised DAP column; using day after planting obtained from PDAT.
-        For TotalDas = 1 To index
-            WholeLine = " " & MAT(TotalDas) & "  " & _
-            Runnum(TotalDas) & "   " & DAP(TotalDas) & lines(TotalDas)
-            ' Every occurrence of the year text in the row is blanked with four spaces, keeping
-            ' the width. The next line puts the year once at the front.
-            WholeLine = Replace(WholeLine, CStr(YEARS(TotalDas)), "    ")
+            'UPGRADE_WARNING: Lower bound of array lines was changed from 1 to 0. Click for more: 'ms-help://MS.VSCC.v90/dv_commoner/local/redirect.htm?keyword="0F1C9BE1-AEA8-40B2-A4DD-4158A4BA87EC"'
+            Dim lines(index) As String
+            'UPGRADE_WARNING: Lower bound of array DAP was changed from 1 to 0. Click for more: 'ms-help://MS.VSCC.v90/dv_commoner/local/redirect.htm?keyword="0F1C9BE1-AEA8-40B2-A4DD-4158A4BA87EC"'
+            'UPGRADE_WARNING: Lower bound of array MAT was changed from 1 to 0. Click for more: 'ms-help://MS.VSCC.v90/dv_commoner/local/redirect.htm?keyword="0F1C9BE1-AEA8-40B2-A4DD-4158A4BA87EC"'
+            'UPGRADE_WARNING: Lower bound of array Runnum was changed from 1 to 0. Click for more: 'ms-help://MS.VSCC.v90/dv_commoner/local/redirect.htm?keyword="0F1C9BE1-AEA8-40B2-A4DD-4158A4BA87EC"'
+            ReDim DAP(index), YEARS(index), MAT(index), Runnum(index)
+            ' InStr positions are 1-based and 0 when a label is missing.
+            lpos = InStr(WholeLine, "PDAT")
+            HDATLoc = InStr(WholeLine, "HDAT")
+            SDATLoc = InStr(WholeLine, "SDAT")
+            TNAMLoc = InStr(WholeLine, "TNAM")
+            'now to remove the spaces by using underscores
+            For TotalDas = TNAMLoc + 5 To WholeLine.Length
+                If Not (Mid(WholeLine, TotalDas, 1) = " ") Then
+                    AdjustedColHeader = TotalDas
+                    Exit For
+                End If
+            Next
 
-            WholeLine = " " + (CStr(YEARS(TotalDas))) + WholeLine
-            ' InStr gives 0 when the text is absent, which equals False. "-99" becomes "  0" of
-            ' the same width, so missing summary values are graphed as zero.
-            While InStr(1, WholeLine, "-99") <> False
-                WholeLine = Replace(WholeLine, "-99", "  0")
-            End While
+            ' Now, trying to shorten Year DOY DAS      DAP to YEAR DOY DAS   DAP
+            ' And then after that, chop off the treatment name column between
+            ' TNAM
+            '
+            ' Revising DAP column in Summary
 
-            '19th aug 2008 - there was no real space between colums (ie, SDAT and TNAM)
-            WholeLine = Mid(WholeLine, 1, 30) + Mid(WholeLine, SDATLoc + 21)
+            WholeLine = "@YEAR DOY  DAS   DAP    " & Mid(WholeLine, 5)
+            ' The new prefix is 24 characters and replaces the first 4, so every original column moves
+            ' 20 to the right and SDATLoc+20 is where SDAT now starts. Header columns from 31 up to
+            ' that point are dropped.
+            WholeLine = Mid(WholeLine, 1, 30) + Mid(WholeLine, SDATLoc + 20)
+            WholeLine = Replace(WholeLine, "RUNNO", "TREAT")
 
             newFileWriter.WriteLine(WholeLine)
-        Next TotalDas
-        newFileWriter.Close()
-        newFileWriter.Dispose()
+
+            For TotalDas = 1 To index
+                'Read crop model's summary output file.
+                lines(TotalDas) = oldFileReader.ReadLine
+
+                ' Each value is the last three of the four characters starting at its header's column.
+                Runnum(TotalDas) = CInt(Microsoft.VisualBasic.Right(Mid(lines(TotalDas), SDATLoc, 4), 3))
+                DAP(TotalDas) = CInt(Microsoft.VisualBasic.Right(Mid(lines(TotalDas), lpos, 4), 3))
+                ' HDAT is read as a seven-digit field starting three columns left of its header. The
+                ' first four digits give the year and the last three give MAT; for example, 1982110
+                ' gives 1982 and 110.
+                MAT(TotalDas) = CInt(Microsoft.VisualBasic.Right(Mid(lines(TotalDas), HDATLoc, 4), 3))
+                YEARS(TotalDas) = CInt(Microsoft.VisualBasic.Left(Mid(lines(TotalDas), HDATLoc - 3, 7), 4))
+
+                For j = TNAMLoc To (AdjustedColHeader)
+                    ' Spaces inside the treatment name become underscores so the name stays one field.
+                    ' The scan stops at the first double space, a tab, or one column before the next
+                    ' header, and only that span is rewritten, e.g. "Low N  " becomes "Low_N  ".
+                    If Mid(lines(TotalDas), j, 2) = "  " Or Mid(lines(TotalDas), j, 1) = Chr(9) Or j = AdjustedColHeader - 1 Then
+                        Mid(lines(TotalDas), TNAMLoc, j - TNAMLoc) = Replace(lines(TotalDas), " ", "_", TNAMLoc, j - TNAMLoc)
+                        Exit For
+                    End If
+                Next
+                ' The procedure could produce an abnormal result when some
+                ' treatment names are devoid of spaces ofter get replaced
+                ' by "_". Therefore, it is very important to specify the end
+                '  of TNAM.
+            Next TotalDas
+            oldFileReader.Close()
+            oldFileReader.Dispose()
+
+            '29th oct 2009
+            'Revised DAP column; using day after planting obtained from PDAT.
+            For TotalDas = 1 To index
+                WholeLine = " " & MAT(TotalDas) & "  " & _
+                Runnum(TotalDas) & "   " & DAP(TotalDas) & lines(TotalDas)
+                ' The year text is blanked with four spaces wherever it starts a date, that is
+                ' where three digits follow, keeping the width. The next line puts the year once
+                ' at the front.
+                WholeLine = Regex.Replace(WholeLine, CStr(YEARS(TotalDas)) & "(?=\d\d\d)", "    ")
+
+                WholeLine = " " + (CStr(YEARS(TotalDas))) + WholeLine
+                ' InStr gives 0 when the text is absent, which equals False. "-99" becomes "  0" of
+                ' the same width, so missing summary values are graphed as zero.
+                While InStr(1, WholeLine, "-99") <> False
+                    WholeLine = Replace(WholeLine, "-99", "  0")
+                End While
+
+                '19th aug 2008 - there was no real space between colums (ie, SDAT and TNAM)
+                WholeLine = Mid(WholeLine, 1, 30) + Mid(WholeLine, SDATLoc + 21)
+
+                newFileWriter.WriteLine(WholeLine)
+            Next TotalDas
+            newFileWriter.Close()
+            newFileWriter.Dispose()
+        Finally
+            oldFileReader.Close()
+            newFileWriter.Close()
+        End Try
     End Sub
     ''' <summary>
     ''' Copies an evaluation output from its *EVAL line into newFile. The copy gets a single *RUN 1
@@ -742,136 +748,142 @@ Friend Class frm5Splash
         Dim HDATLen As Integer
         Dim newFileWriter As New System.IO.StreamWriter(newFile)
         Dim tmpStr As String = ""
-        'find start of output summary for evaluate file
-        index = 0
-        totlines = ""
+        Try
+            'find start of output summary for evaluate file
+            index = 0
+            totlines = ""
 
 
-        ' Lines before the first one containing "*EVAL" are skipped and not copied.
-        While Not totlines.Contains("*EVAL")
-            totlines = oldFileReader.ReadLine
-        End While
-        For runCount = 1 To totlines.Length
-            ' name of experiment file
-            'UPGRADE_WARNING: Couldn't resolve default property of object Mid(). Click for more: 'ms-help://MS.VSCC.v90/dv_commoner/local/redirect.htm?keyword="6B35FFD5-8C3C-478E-82D7-932D2C1229DC"'
-            If Mid(totlines, runCount, 1) = ":" Then
+            ' Lines before the first one containing "*EVAL" are skipped and not copied.
+            While Not totlines.Contains("*EVAL")
+                totlines = oldFileReader.ReadLine
+            End While
+            For runCount = 1 To totlines.Length
+                ' name of experiment file
                 'UPGRADE_WARNING: Couldn't resolve default property of object Mid(). Click for more: 'ms-help://MS.VSCC.v90/dv_commoner/local/redirect.htm?keyword="6B35FFD5-8C3C-478E-82D7-932D2C1229DC"'
-                ExpName = Mid(totlines, runCount + 2, 8)
-                'UPGRADE_WARNING: Couldn't resolve default property of object Mid(). Click for more: 'ms-help://MS.VSCC.v90/dv_commoner/local/redirect.htm?keyword="6B35FFD5-8C3C-478E-82D7-932D2C1229DC"'
-                ExpNo = Mid(totlines, runCount + 10, 2)
-                Exit For
+                If Mid(totlines, runCount, 1) = ":" Then
+                    'UPGRADE_WARNING: Couldn't resolve default property of object Mid(). Click for more: 'ms-help://MS.VSCC.v90/dv_commoner/local/redirect.htm?keyword="6B35FFD5-8C3C-478E-82D7-932D2C1229DC"'
+                    ExpName = Mid(totlines, runCount + 2, 8)
+                    'UPGRADE_WARNING: Couldn't resolve default property of object Mid(). Click for more: 'ms-help://MS.VSCC.v90/dv_commoner/local/redirect.htm?keyword="6B35FFD5-8C3C-478E-82D7-932D2C1229DC"'
+                    ExpNo = Mid(totlines, runCount + 10, 2)
+                    Exit For
 
-            End If
-        Next
-        'UPGRADE_WARNING: Couldn't resolve default property of object newFileWriter. Click for more: 'ms-help://MS.VSCC.v90/dv_commoner/local/redirect.htm?keyword="6A50421D-15FE-4896-8A1B-2EC21E9037B2"'
-        newFileWriter.WriteLine(totlines)
-        'UPGRADE_WARNING: Couldn't resolve default property of object newFileWriter. Click for more: 'ms-help://MS.VSCC.v90/dv_commoner/local/redirect.htm?keyword="6A50421D-15FE-4896-8A1B-2EC21E9037B2"'
-        newFileWriter.WriteLine()     ' WritLine() for a blank line.
-        'UPGRADE_WARNING: Couldn't resolve default property of object newFileWriter. Click for more: 'ms-help://MS.VSCC.v90/dv_commoner/local/redirect.htm?keyword="6A50421D-15FE-4896-8A1B-2EC21E9037B2"'
-        newFileWriter.WriteLine("*RUN  1")
-        'UPGRADE_WARNING: Couldn't resolve default property of object newFileWriter. Click for more: 'ms-help://MS.VSCC.v90/dv_commoner/local/redirect.htm?keyword="6A50421D-15FE-4896-8A1B-2EC21E9037B2"'
-        newFileWriter.WriteLine("")
-        'UPGRADE_WARNING: Couldn't resolve default property of object newFileWriter. Click for more: 'ms-help://MS.VSCC.v90/dv_commoner/local/redirect.htm?keyword="6A50421D-15FE-4896-8A1B-2EC21E9037B2"'
-        newFileWriter.WriteLine(" EXPERIMENT        : " & ExpName & " " & ExpNo & " ")
-        'UPGRADE_WARNING: Couldn't resolve default property of object newFileWriter. Click for more: 'ms-help://MS.VSCC.v90/dv_commoner/local/redirect.htm?keyword="6A50421D-15FE-4896-8A1B-2EC21E9037B2"'
-        newFileWriter.WriteLine()
-
-        ' After the *EVAL line, one line is skipped and the next is taken as the column labels.
-        oldFileReader.ReadLine()
-        totlines = oldFileReader.ReadLine()
-
-        While Not oldFileReader.EndOfStream
-            line = oldFileReader.ReadLine()
-            index = index + 1
-        End While
-
-        oldFileReader.Close()
-        'this is just a way of counting the total number of lines
-        oldFileReader = New System.IO.StreamReader(oldFile)
-        'UPGRADE_WARNING: Lower bound of array YEARS was changed from 1 to 0. Click for more: 'ms-help://MS.VSCC.v90/dv_commoner/local/redirect.htm?keyword="0F1C9BE1-AEA8-40B2-A4DD-4158A4BA87EC"'
-        ReDim YEARS(index)
-
-
-        tmpStr = ""
-        ' Reading again from the top, this stops just past the "@RUN" label line so the next read
-        ' is the first data row.
-        Do While True
-            tmpStr = oldFileReader.ReadLine
-            runCount = runCount + 1
-            If tmpStr.ToUpper.Contains("@RUN") Then
-                Exit Do
-            End If
-        Loop
-
-        'UPGRADE_WARNING: Lower bound of array lines was changed from 1 to 0. Click for more: 'ms-help://MS.VSCC.v90/dv_commoner/local/redirect.htm?keyword="0F1C9BE1-AEA8-40B2-A4DD-4158A4BA87EC"'
-        ReDim lines(index)
-
-        If (totlines.ToUpper.Contains("TRTNO")) Then
-            ' "   TN" is the same five characters wide as TRTNO, so later column positions do not
-            ' shift.
-            totlines = Replace(totlines, "TRTNO", "   TN") ' Format A Summary File (OSU) from TRTNO to TN.
-        End If
-
-        'finding the lengths is not a general way to parse the string
-        TNAMLoc = totlines.IndexOf("TN")
-        HDATLen = totlines.IndexOf("CR") - totlines.IndexOf("TN") + 1 'to find length of TRT column
-        TotalDas = totlines.IndexOf("CR") + 4
-        totlines = "@YEAR    " + Mid(totlines, 2, 3) + Mid(totlines, TNAMLoc, HDATLen) + Mid(totlines, TotalDas) ' Removing RUNNO and adding TRTNO and attaching YEAR to the begining of the string.
-        totlines = Replace(totlines, "RUN", "TREAT")
-
-        newFileWriter.WriteLine(totlines)
-
-        ' Each row takes its year from the two digits at columns 10–11, always with century 19, so
-        ' 82 becomes 1982. The row is rebuilt from columns 1–5, the treatment span and the tail
-        ' from TotalDas, matching the header slices.
-        For runCount = 1 To index
-            ' Read summary output file.
-            lines(runCount) = oldFileReader.ReadLine
-            'UPGRADE_WARNING: Couldn't resolve default property of object YEARS(runCount). Click for more: 'ms-help://MS.VSCC.v90/dv_commoner/local/redirect.htm?keyword="6A50421D-15FE-4896-8A1B-2EC21E9037B2"'
-            'UPGRADE_WARNING: Couldn't resolve default property of object Mid(). Click for more: 'ms-help://MS.VSCC.v90/dv_commoner/local/redirect.htm?keyword="6B35FFD5-8C3C-478E-82D7-932D2C1229DC"'
-            YEARS(runCount) = CInt("19" & Mid(lines(runCount), 10, 2)) ' Temporarirly extracting and saving the YEAR into the array - YEARS().
-            'UPGRADE_WARNING: Couldn't resolve default property of object Mid(). Click for more: 'ms-help://MS.VSCC.v90/dv_commoner/local/redirect.htm?keyword="6B35FFD5-8C3C-478E-82D7-932D2C1229DC"'
-            lines(runCount) = " " & YEARS(runCount) & "    " & Mid(lines(runCount), 1, 5) & Mid(lines(runCount), TNAMLoc, HDATLen) & Mid(lines(runCount), TotalDas) ' Inserting the saved YEAR into lines().
-        Next
-
-        oldFileReader.Close()
-        oldFileReader.Dispose()
-
-        ' Longer patterns go first. "*****.**" contains "*.*", so reversing the two would leave
-        ' stray asterisks such as "****-99*".
-        For runCount = 1 To index
-            totlines = lines(runCount)
-            ' Each Replace repeats until the text is gone because one pass misses overlapping
-            ' hits. For example, " . . " needs two passes, and "-9999" needs two passes to reach
-            ' "-99".
-            Do While InStr(1, totlines, "*****.**") <> False
-                ' Replacing the invalid value ("*****.**") with "-99" for best understands in graph.
-                totlines = Replace(totlines, "*****.**", "-99")
-            Loop
-            Do While InStr(1, totlines, "*.*") <> False
-                ' Replaciing another invalid value ( "*.*" ) with " -99"
-                totlines = Replace(totlines, "*.*", "-99")
-            Loop
-            Do While InStr(1, totlines, " . ") <> False
-                ' Replaciing another invalid value ( " . " ) with " -99"
-                totlines = Replace(totlines, " . ", " -99 ")
-            Loop
-            Do While InStr(1, totlines, "-999") <> False
-                ' Replaciing another invalid value ( " -999 " ) with  -99"
-                totlines = Replace(totlines, "-999", "-99")
-            Loop
-            Do While InStr(1, totlines, "-99.0") <> False
-                ' Replacing invalid value ( -99.0 ) with  -99"
-                totlines = Replace(totlines, "-99.0", "-99")
-            Loop
-            Do While InStr(1, totlines, "****") <> False
-                ' Replaciing another invalid value ( "****" ) with " -99"
-                totlines = Replace(totlines, "****", "-99")
-            Loop
+                End If
+            Next
+            'UPGRADE_WARNING: Couldn't resolve default property of object newFileWriter. Click for more: 'ms-help://MS.VSCC.v90/dv_commoner/local/redirect.htm?keyword="6A50421D-15FE-4896-8A1B-2EC21E9037B2"'
             newFileWriter.WriteLine(totlines)
-        Next
-        newFileWriter.Close()
-        newFileWriter.Dispose()
+            'UPGRADE_WARNING: Couldn't resolve default property of object newFileWriter. Click for more: 'ms-help://MS.VSCC.v90/dv_commoner/local/redirect.htm?keyword="6A50421D-15FE-4896-8A1B-2EC21E9037B2"'
+            newFileWriter.WriteLine()     ' WritLine() for a blank line.
+            'UPGRADE_WARNING: Couldn't resolve default property of object newFileWriter. Click for more: 'ms-help://MS.VSCC.v90/dv_commoner/local/redirect.htm?keyword="6A50421D-15FE-4896-8A1B-2EC21E9037B2"'
+            newFileWriter.WriteLine("*RUN  1")
+            'UPGRADE_WARNING: Couldn't resolve default property of object newFileWriter. Click for more: 'ms-help://MS.VSCC.v90/dv_commoner/local/redirect.htm?keyword="6A50421D-15FE-4896-8A1B-2EC21E9037B2"'
+            newFileWriter.WriteLine("")
+            'UPGRADE_WARNING: Couldn't resolve default property of object newFileWriter. Click for more: 'ms-help://MS.VSCC.v90/dv_commoner/local/redirect.htm?keyword="6A50421D-15FE-4896-8A1B-2EC21E9037B2"'
+            newFileWriter.WriteLine(" EXPERIMENT        : " & ExpName & " " & ExpNo & " ")
+            'UPGRADE_WARNING: Couldn't resolve default property of object newFileWriter. Click for more: 'ms-help://MS.VSCC.v90/dv_commoner/local/redirect.htm?keyword="6A50421D-15FE-4896-8A1B-2EC21E9037B2"'
+            newFileWriter.WriteLine()
+
+            ' After the *EVAL line, one line is skipped and the next is taken as the column labels.
+            oldFileReader.ReadLine()
+            totlines = oldFileReader.ReadLine()
+
+            While Not oldFileReader.EndOfStream
+                line = oldFileReader.ReadLine()
+                index = index + 1
+            End While
+
+            oldFileReader.Close()
+            'this is just a way of counting the total number of lines
+            oldFileReader = New System.IO.StreamReader(oldFile)
+            'UPGRADE_WARNING: Lower bound of array YEARS was changed from 1 to 0. Click for more: 'ms-help://MS.VSCC.v90/dv_commoner/local/redirect.htm?keyword="0F1C9BE1-AEA8-40B2-A4DD-4158A4BA87EC"'
+            ReDim YEARS(index)
+
+
+            tmpStr = ""
+            ' Reading again from the top, this stops just past the "@RUN" label line so the next read
+            ' is the first data row.
+            Do While True
+                tmpStr = oldFileReader.ReadLine
+                runCount = runCount + 1
+                If tmpStr.ToUpper.Contains("@RUN") Then
+                    Exit Do
+                End If
+            Loop
+
+            'UPGRADE_WARNING: Lower bound of array lines was changed from 1 to 0. Click for more: 'ms-help://MS.VSCC.v90/dv_commoner/local/redirect.htm?keyword="0F1C9BE1-AEA8-40B2-A4DD-4158A4BA87EC"'
+            ReDim lines(index)
+
+            If (totlines.ToUpper.Contains("TRTNO")) Then
+                ' "   TN" is the same five characters wide as TRTNO, so later column positions do not
+                ' shift.
+                totlines = Replace(totlines, "TRTNO", "   TN") ' Format A Summary File (OSU) from TRTNO to TN.
+            End If
+
+            'finding the lengths is not a general way to parse the string
+            TNAMLoc = totlines.IndexOf("TN")
+            HDATLen = totlines.IndexOf("CR") - totlines.IndexOf("TN") + 1 'to find length of TRT column
+            TotalDas = totlines.IndexOf("CR") + 4
+            totlines = "@YEAR    " + Mid(totlines, 2, 3) + Mid(totlines, TNAMLoc, HDATLen) + Mid(totlines, TotalDas) ' Removing RUNNO and adding TRTNO and attaching YEAR to the begining of the string.
+            totlines = Replace(totlines, "RUN", "TREAT")
+
+            newFileWriter.WriteLine(totlines)
+
+            ' Each row takes its year from the two digits at columns 10–11, with century 19
+            ' above 50 and 20 otherwise, so 82 becomes 1982 and 05 becomes 2005. The row is
+            ' rebuilt from columns 1–5, the treatment span and the tail from TotalDas, matching
+            ' the header slices.
+            For runCount = 1 To index
+                ' Read summary output file.
+                lines(runCount) = oldFileReader.ReadLine
+                'UPGRADE_WARNING: Couldn't resolve default property of object YEARS(runCount). Click for more: 'ms-help://MS.VSCC.v90/dv_commoner/local/redirect.htm?keyword="6A50421D-15FE-4896-8A1B-2EC21E9037B2"'
+                'UPGRADE_WARNING: Couldn't resolve default property of object Mid(). Click for more: 'ms-help://MS.VSCC.v90/dv_commoner/local/redirect.htm?keyword="6B35FFD5-8C3C-478E-82D7-932D2C1229DC"'
+                YEARS(runCount) = CInt(If(Val(Mid(lines(runCount), 10, 2)) > 50, "19", "20") & Mid(lines(runCount), 10, 2)) ' Temporarirly extracting and saving the YEAR into the array - YEARS().
+                'UPGRADE_WARNING: Couldn't resolve default property of object Mid(). Click for more: 'ms-help://MS.VSCC.v90/dv_commoner/local/redirect.htm?keyword="6B35FFD5-8C3C-478E-82D7-932D2C1229DC"'
+                lines(runCount) = " " & YEARS(runCount) & "    " & Mid(lines(runCount), 1, 5) & Mid(lines(runCount), TNAMLoc, HDATLen) & Mid(lines(runCount), TotalDas) ' Inserting the saved YEAR into lines().
+            Next
+
+            oldFileReader.Close()
+            oldFileReader.Dispose()
+
+            ' Longer patterns go first. "*****.**" contains "*.*", so reversing the two would leave
+            ' stray asterisks such as "****-99*".
+            For runCount = 1 To index
+                totlines = lines(runCount)
+                ' Each Replace repeats until the text is gone because one pass misses overlapping
+                ' hits. For example, " . . " needs two passes, and "-9999" needs two passes to reach
+                ' "-99".
+                Do While InStr(1, totlines, "*****.**") <> False
+                    ' Replacing the invalid value ("*****.**") with "-99" for best understands in graph.
+                    totlines = Replace(totlines, "*****.**", "-99")
+                Loop
+                Do While InStr(1, totlines, "*.*") <> False
+                    ' Replaciing another invalid value ( "*.*" ) with " -99"
+                    totlines = Replace(totlines, "*.*", "-99")
+                Loop
+                Do While InStr(1, totlines, " . ") <> False
+                    ' Replaciing another invalid value ( " . " ) with " -99"
+                    totlines = Replace(totlines, " . ", " -99 ")
+                Loop
+                Do While InStr(1, totlines, "-999") <> False
+                    ' Replaciing another invalid value ( " -999 " ) with  -99"
+                    totlines = Replace(totlines, "-999", "-99")
+                Loop
+                Do While InStr(1, totlines, "-99.0") <> False
+                    ' Replacing invalid value ( -99.0 ) with  -99"
+                    totlines = Replace(totlines, "-99.0", "-99")
+                Loop
+                Do While InStr(1, totlines, "****") <> False
+                    ' Replaciing another invalid value ( "****" ) with " -99"
+                    totlines = Replace(totlines, "****", "-99")
+                Loop
+                newFileWriter.WriteLine(totlines)
+            Next
+            newFileWriter.Close()
+            newFileWriter.Dispose()
+        Finally
+            oldFileReader.Close()
+            newFileWriter.Close()
+        End Try
     End Sub
 
 End Class

@@ -368,7 +368,7 @@ Module modData
         Dim index As Integer
         Dim all_Comp_worksheet As Excel.Worksheet
         Dim order_list As List(Of String)
-        Dim run_ctr, row As Integer
+        Dim run_ctr, row, max_row As Integer
         Dim write_flag, address_flag As Boolean
         Dim transfer_array(,) As String
         Dim transfer_array2(,) As String
@@ -590,7 +590,6 @@ Module modData
 
                                                 Else
                                                     se_mx_mxzero_array(0, 0) = False
-                                                    run_simulated.Add(CDbl(cell_zero))
 
                                                 End If
                                         End Select
@@ -713,8 +712,8 @@ Module modData
 
                             Next
 
-                            ind_run_hash("simulated_coords") = ToAlpha(i_global_col + 2) & i_measure_col & ":" & ToAlpha(i_global_col + 2) & row
-                            ind_run_hash("measured_coords") = ToAlpha(i_global_col + 1) & i_measure_col & ":" & ToAlpha(i_global_col + 1) & row
+                            ind_run_hash("simulated_coords") = ToAlpha(i_global_col + 1) & i_measure_col & ":" & ToAlpha(i_global_col + 1) & row
+                            ind_run_hash("measured_coords") = ToAlpha(i_global_col + 2) & i_measure_col & ":" & ToAlpha(i_global_col + 2) & row
                             ind_run_hash("simulated_list") = run_simulated
                             ind_run_hash("measured_list") = run_measured
 
@@ -726,8 +725,8 @@ Module modData
                             run_ctr += 1
                             address_flag = True
                             ' When no measured value in this run paired with a simulated one, the
-                            ' shading entry is dropped again.
-                            If mxzero_flag = True Then
+                            ' shading entry this run added, if any, is dropped again.
+                            If mxzero_flag = True And val_ctr > 0 Then
                                 index = list_rm_time_headers.Count
                                 If index > 0 Then
                                     list_rm_time_headers.RemoveAt(index - 1)
@@ -939,8 +938,8 @@ Module modData
 
                             Next
 
-                            ind_run_hash("simulated_coords") = ToAlpha(i_global_col + 2) & i_measure_col & ":" & ToAlpha(i_global_col + 2) & row
-                            ind_run_hash("measured_coords") = ToAlpha(i_global_col + 1) & i_measure_col & ":" & ToAlpha(i_global_col + 1) & row
+                            ind_run_hash("simulated_coords") = ToAlpha(i_global_col + 1) & i_measure_col & ":" & ToAlpha(i_global_col + 1) & row
+                            ind_run_hash("measured_coords") = ToAlpha(i_global_col + 2) & i_measure_col & ":" & ToAlpha(i_global_col + 2) & row
                             ind_run_hash("simulated_list") = run_simulated
                             ind_run_hash("measured_list") = run_measured
 
@@ -949,7 +948,7 @@ Module modData
                             title_hash(_run) = ind_run_hash
                             run_ctr += 1
                             address_flag = True
-                            If mxzero_flag = True Then
+                            If mxzero_flag = True And val_ctr > 0 Then
                                 index = list_rm_time_headers.Count
                                 If index > 0 Then
                                     list_rm_time_headers.RemoveAt(index - 1)
@@ -982,6 +981,7 @@ Module modData
                     i_global_col += 5
 
                     all_data.AddLast(transfer_array2)
+                    max_row = Math.Max(max_row, row)
                 End If
 
 
@@ -1017,9 +1017,9 @@ Module modData
                 Exit Sub
             End If
 
-            ' temp_array only sets the output size, taken from the last variable's row count and
-            ' the column pointer. The cell text comes from all_data below.
-            ReDim temp_array(row, i_global_col)
+            ' temp_array only sets the output size, taken from the largest variable's row count
+            ' and the column pointer. The cell text comes from all_data below.
+            ReDim temp_array(max_row, i_global_col)
 
             For i_row As Integer = 0 To temp_array.GetUpperBound(0)
                 For i_col As Integer = 0 To temp_array.GetUpperBound(1)
@@ -1028,7 +1028,7 @@ Module modData
                 Next
             Next
 
-            ReDim final_array(row, i_global_col)
+            ReDim final_array(max_row, i_global_col)
             enum_all_array = all_data.GetEnumerator
 
             index = -1
@@ -1474,9 +1474,10 @@ Module modData
 
             char_ln = mystreamR.ReadLine
         Loop
+        mystreamR.Close()
         mystreamR = New StreamReader(filenames(1))
 
-        Do Until char_ln Is Nothing
+        Do Until mystreamR.EndOfStream
             Console.WriteLine(char_ln)
 
             char_ln = mystreamR.ReadLine
@@ -1576,6 +1577,7 @@ Module modData
         Loop
 
         mystreamw.Close()
+        mystreamR.Close()
 
 
     End Sub
@@ -1735,7 +1737,7 @@ Module modData
         Next m
         Dim final_array(row_ctr - 1, col_ctr - 1) As String
 
-        Dim evaluation_array(row_ctr - 1, col_ctr - 1) As String
+        Dim evaluation_array(row_ctr - 1, col_ctr * return_coords_list.Count - 1) As String
 
         For row As Integer = 1 To row_ctr
             For col As Integer = 1 To col_ctr

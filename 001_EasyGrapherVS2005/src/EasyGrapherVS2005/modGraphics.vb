@@ -251,10 +251,10 @@ Module modGraphics
 
 
             objExcelSeries = objExcelSeriesCollection.NewSeries
-            objExcelSeries.Values = objXYGraphDataWorkSheet.Range(x_start & strNumber & ":" & x_start & csx_end)
             ' The measured range reuses strNumber, the start row taken from the simulated
             ' coordinates, so simulated and measured values must sit on the same rows.
-            objExcelSeries.XValues = objXYGraphDataWorkSheet.Range(y_start & strNumber & ":" & y_start & csy_end)
+            objExcelSeries.Values = objXYGraphDataWorkSheet.Range(y_start & strNumber & ":" & y_start & csy_end)
+            objExcelSeries.XValues = objXYGraphDataWorkSheet.Range(x_start & strNumber & ":" & x_start & csx_end)
 
             series_counter += 1
             With objExcelSeries
@@ -624,7 +624,7 @@ Module modGraphics
                         .Border.Color = RGB(0, 0, 255)
                         .MarkerStyle = XlMarkerStyle.xlMarkerStyleSquare
                         .MarkerBackgroundColor = RGB(0, 0, 255)
-                        .MarkerBackgroundColor = RGB(0, 0, 255)
+                        .MarkerForegroundColor = RGB(0, 0, 255)
                         .MarkerSize = 4
                     End With
                 ElseIf frm5Splash.EVALUATE Then
@@ -634,7 +634,7 @@ Module modGraphics
                         .MarkerStyle = XlMarkerStyle.xlMarkerStyleCircle
 
                         .MarkerBackgroundColor = RGB(0, 0, 255)
-                        .MarkerBackgroundColor = RGB(0, 0, 255)
+                        .MarkerForegroundColor = RGB(0, 0, 255)
                         .MarkerSize = 6
                     End With
                 ElseIf frm5Splash.BARPLOT = False Then
@@ -759,8 +759,8 @@ Module modGraphics
 
     ''' <summary>
     ''' This adds one measured series for run_name. header is the y variable, and color must contain
-    ''' digits to pick the palette index. The series is added first, so it stays in the collection
-    ''' even if a later step fails.
+    ''' digits to pick the palette index. The series is added first, and deleted again if a later
+    ''' step on the DAS path fails.
     ''' </summary>
     Sub Plot_MeasuredPointsSeries(ByRef objSeriesCollection As Excel.SeriesCollection, ByVal x_var As String, ByVal header As String, ByVal run_name As String, ByVal color As String)
 
@@ -774,9 +774,8 @@ Module modGraphics
         Dim YearLabel As String = MakeLabel("DAS")
         If x_var.Equals(YearLabel) Then
 
-            ' Only the DAS path sets this handler. Any later error jumps to L0 and returns,
-            ' leaving the series added above in the chart. On the other path, errors reach the
-            ' caller.
+            ' Only the DAS path sets this handler. Any later error jumps to L0, which deletes the
+            ' series added above and returns. On the other path, errors reach the caller.
             On Error GoTo L0
 
             Dim x_save As Range
@@ -850,6 +849,7 @@ Module modGraphics
 
         objcurrentseries = Nothing
 L0:
+        If objcurrentseries IsNot Nothing Then objcurrentseries.Delete()
 
     End Sub
 
@@ -1130,8 +1130,8 @@ L0:
 
             .DisplayEquation = True
             .DisplayRSquared = True
-            .InterceptIsAuto = True
             .Intercept = 0
+            .InterceptIsAuto = True
             With .Border
                 .ColorIndex = 1
                 .Weight = line_thickness

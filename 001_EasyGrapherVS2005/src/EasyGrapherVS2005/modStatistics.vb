@@ -47,8 +47,8 @@ Module modStatistics
                             ' are paired with them by the same index.
                             For index_run = 0 To CType(CType(CType(g_Correlated_hash(var_name_str), Hashtable)(orig_run_name), Hashtable)("measured_list"), List(Of Double)).Count - 1
 
-                                dataX.Add(CType(CType(CType(g_Correlated_hash(var_name_str), Hashtable)(orig_run_name), Hashtable)("measured_list"), List(Of Double))(index_run))
                                 dataY.Add(CType(CType(CType(g_Correlated_hash(var_name_str), Hashtable)(orig_run_name), Hashtable)("simulated_list"), List(Of Double))(index_run))
+                                dataX.Add(CType(CType(CType(g_Correlated_hash(var_name_str), Hashtable)(orig_run_name), Hashtable)("measured_list"), List(Of Double))(index_run))
                             Next
                         Catch ex As Exception
                             frm8Select.chkRUNbox.SetItemCheckState(CInt(orig_run_name.Substring(4)) - 1, CheckState.Unchecked)
@@ -63,8 +63,8 @@ Module modStatistics
                         Dim index_run As Integer = 0
                         Try
                             For index_run = 0 To CType(CType(CType(g_Correlated_hash(var_name_str), Hashtable)(orig_run_name), Hashtable)("measured_list"), List(Of Double)).Count - 1
-                                dataX.Add(CType(CType(CType(g_Correlated_hash(var_name_str), Hashtable)(orig_run_name), Hashtable)("measured_list"), List(Of Double))(index_run))
                                 dataY.Add(CType(CType(CType(g_Correlated_hash(var_name_str), Hashtable)(orig_run_name), Hashtable)("simulated_list"), List(Of Double))(index_run))
+                                dataX.Add(CType(CType(CType(g_Correlated_hash(var_name_str), Hashtable)(orig_run_name), Hashtable)("measured_list"), List(Of Double))(index_run))
                             Next
                         Catch ex As Exception
                         End Try
@@ -201,7 +201,7 @@ Module modStatistics
         g_objExcel.DisplayAlerts = False
         ' The range runs from B3 to the column after the last block, down to row new_col only.
         ' Alerts are off, so the replace shows no prompt, and they are restored after.
-        CType(objDestinationWorkSheet, Excel._Worksheet).Range("B3:" & ToAlpha(calc_stat_xcol) & "" & new_col.ToString).Replace(What:="-99", Replacement:="", LookAt:=Excel.XlLookAt.xlPart, SearchOrder:=Excel.XlSearchOrder.xlByRows)
+        CType(objDestinationWorkSheet, Excel._Worksheet).Range("B3:" & ToAlpha(calc_stat_xcol) & "" & new_col.ToString).Replace(What:="-99", Replacement:="", LookAt:=Excel.XlLookAt.xlWhole, SearchOrder:=Excel.XlSearchOrder.xlByRows)
         g_objExcel.DisplayAlerts = True
     End Sub
 
