@@ -81,10 +81,11 @@ Module modStatistics
                     Try
 
                         ' One index reads both lists, so pairs stay aligned. A simulated list
-                        ' shorter than the measured one throws into the Catch.
+                        ' shorter than the measured one throws into the Catch before that pair's
+                        ' measured value is added.
                         For q As Integer = 0 To CType(CType(CType(modData.g_Correlated_hash(run_key), Hashtable)(label_key), Hashtable)("measured_list"), List(Of Double)).Count - 1
-                            measured_list.Add(CType(CType(CType(modData.g_Correlated_hash(run_key), Hashtable)(label_key), Hashtable)("measured_list"), List(Of Double))(q))
                             simulated_list.Add(CType(CType(CType(modData.g_Correlated_hash(run_key), Hashtable)(label_key), Hashtable)("simulated_list"), List(Of Double))(q))
+                            measured_list.Add(CType(CType(CType(modData.g_Correlated_hash(run_key), Hashtable)(label_key), Hashtable)("measured_list"), List(Of Double))(q))
                         Next
 
                     Catch x As Exception
@@ -94,7 +95,7 @@ Module modStatistics
                         If objDestinationWorkSheet.Name = "XYGraphData" Then
                             ' The number after the run label's fourth character is 1-based, while
                             ' the list index is 0-based.
-                            frm8Select.chkRUNbox.SetItemCheckState(CInt(modData.g_inv_run_to_label(label_key).ToString.Substring(4)) - 1, CheckState.Unchecked)
+                            frm8Select.chkRUNbox.SetItemCheckState(CInt(label_key.Substring(4)) - 1, CheckState.Unchecked)
                             ' Pooling stops for this run, but statistics are still computed from
                             ' the pairs already added.
                             Exit For
@@ -175,7 +176,7 @@ Module modStatistics
             ' Example: measured 2 and 4 against simulated 3 and 7 give mean 3, devB 2,
             ' SS_pot_error 10, and EF = 1 − 10/2 = −4.
             EF = 1 - (SS_pot_error / devB)
-            EF1 = 1 - (MAE / EF1)
+            EF1 = 1 - (n / EF1)
 
             RMSE = Sqrt(SS_pot_error / count)
             ' A measured mean of zero makes this and c infinite or NaN. Example: RMSE 2 with mean
@@ -294,9 +295,8 @@ Module modStatistics
         ' Alerts stay off so Replace raises no Excel prompt, and they are restored right after.
         g_objExcel.DisplayAlerts = False
 
-        ' A partial match removes -99 wherever it appears inside a cell's text, up to the first
-        ' statistics row.
-        objDestinationWorkSheet.Range("B3:" & ToAlpha(counter) & data_row.ToString).Replace("-99", "", Excel.XlLookAt.xlPart, Excel.XlSearchOrder.xlByRows)
+        ' Only cells that hold exactly -99 are cleared, up to the first statistics row.
+        objDestinationWorkSheet.Range("B3:" & ToAlpha(counter) & data_row.ToString).Replace("-99", "", Excel.XlLookAt.xlWhole, Excel.XlSearchOrder.xlByRows)
 
         g_objExcel.DisplayAlerts = True
 
