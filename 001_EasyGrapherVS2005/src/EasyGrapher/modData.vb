@@ -1025,7 +1025,7 @@ Module modData
                     run_date_list.Add(Trim(arr_empirical_to_offset(row_index - 1, 1)))
                 Next row_index
 
-                str_value_builder.Append(ToAlpha(array_index) & (end_row_number - 1).ToString)
+                str_value_builder.Append(ToAlpha(array_index) & end_row_number.ToString)
                 row_htb("coords") = str_value_builder.ToString
                 row_htb("date_list") = run_date_list
                 row_htb("value_list") = key_list
