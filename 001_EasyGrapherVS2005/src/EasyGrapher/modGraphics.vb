@@ -8,8 +8,8 @@ Module modGraphics
     ''' <summary>
     ''' The Alias selects the ANSI entry point, matching how Declare marshals String arguments.
     ''' </summary>
-    Private Declare Function FindWindow Lib "user32" Alias "FindWindowA" (ByVal lpClassName As String, ByVal lpWindowName As String) As Long
-    Private Declare Function BringWindowToTop Lib "user32" (ByVal hwnd As Long) As Long
+    Private Declare Function FindWindow Lib "user32" Alias "FindWindowA" (ByVal lpClassName As String, ByVal lpWindowName As String) As IntPtr
+    Private Declare Function BringWindowToTop Lib "user32" (ByVal hwnd As IntPtr) As Integer
 
 #End Region
 
@@ -197,6 +197,7 @@ Module modGraphics
                     End If
 
                 Next item
+                If selected_clbRuns.Count = 0 Then Continue For
 
                 'get x-values for first series
                 'tweeking of source data block
@@ -477,8 +478,6 @@ Module modGraphics
     '-----------------------------------------------------------------------------------------------------------------------------------------------------
     Public Sub Plot_MeasuredPointsSeries(ByRef objSS As Microsoft.Office.Interop.Excel.Series, ByVal x_var As String, ByVal header As String, ByVal run_name As String, ByVal color As String)
         'adds X series
-        ' initialize x-variable
-        x_var = frm8Select.cboXbox1.SelectedItem.ToString
         Dim clr As Integer
 
         'Msg coords with date IF x_var not empirical and header is empirical
@@ -784,7 +783,7 @@ Module modGraphics
                                 .Border.Color = RGB(0, 0, 255)
                                 .MarkerStyle = Microsoft.Office.Interop.Excel.XlMarkerStyle.xlMarkerStyleSquare
                                 .MarkerBackgroundColor = RGB(0, 0, 255)
-                                .MarkerBackgroundColor = RGB(0, 0, 255)
+                                .MarkerForegroundColor = RGB(0, 0, 255)
                                 .MarkerSize = 4
                             End With
                         End If
@@ -888,9 +887,9 @@ Module modGraphics
         If Not handle = 0 Then
             Exit Sub
         End If
-        Dim w_Excel As Long
+        Dim w_Excel As IntPtr
         Dim c As String
-        Dim h As Long
+        Dim h As IntPtr
         'give the window a unique caption so we can find it
 #If DEBUG Then
         ' The GUID makes the caption unique, so FindWindow matches this Excel instance and not
