@@ -33,6 +33,7 @@ Friend Class frm5Splash
             If Not (IO.File.Exists(str_CDEDir)) Then
                 MessageBox.Show("Variable code file also missing, please re-install.", "No label file found", MessageBoxButtons.OK, MessageBoxIcon.Exclamation)
                 Application.Exit()
+                Exit Sub
             End If
         End If
 
@@ -285,172 +286,180 @@ restart:
         cultNumber = ""
         Dim eof, tmp As String
         Dim sr As New IO.StreamReader(oldFile)
-        Dim sr2 As IO.StreamReader
+        Dim sr2 As IO.StreamReader = Nothing
         ' tmp.txt and tmp2.txt live in the current working directory and are deleted at the end.
         Dim w As New IO.StreamWriter("tmp.txt")
-        Dim j2 As Integer
-        Dim x, l, k, n As Integer
-        Dim temp(), temp3() As String
-        Dim i As Integer
-        Dim Value(), Value2(), cultureTrtn(), arrayLine() As Integer
-        Dim n2, k2 As Integer
-        Dim year As Integer
-        year = -99
-        n = 0
-        eof = sr.ReadLine()
-        ' The experiment code is the 8 characters starting two after the first ":", and the next 2
-        ' characters after that are copied too.
-        For i = 1 To eof.Length Step 1
-            If (Mid(eof, i, 1)) = ":" Then
-                expNumber = Mid(eof, i + 2, 8)
-                cultNumber = Mid(eof, i + 10, 2)
-                Exit For
-            End If
-        Next
-
-        w.WriteLine(eof)
-        w.WriteLine()
-        w.WriteLine("*RUN  1")
-        w.WriteLine("")
-        w.WriteLine(" EXPERIMENT        : " & expNumber & " " & cultNumber & " ")
-        w.WriteLine()
-        sr.ReadLine()
-        w.WriteLine(sr.ReadLine())
-
-        tmp = sr.ReadLine()
-        Do Until sr.EndOfStream = True
-            Debug.WriteLine(eof)
+        Dim w2 As IO.StreamWriter = Nothing
+        Try
+            Dim j2 As Integer
+            Dim x, l, k, n As Integer
+            Dim temp(), temp3() As String
+            Dim i As Integer
+            Dim Value(), Value2(), cultureTrtn(), arrayLine() As Integer
+            Dim n2, k2 As Integer
+            Dim year As Integer
+            year = -99
+            n = 0
             eof = sr.ReadLine()
-            n += 1
-        Loop
-        sr.Close()
-
-        sr = New System.IO.StreamReader(oldFile)
-        For k = 1 To 4 Step 1
-            sr.ReadLine()
-        Next
-
-        ReDim temp(n - 1)
-        ReDim Value(n - 1)
-        ReDim arrayLine(n - 1)
-        ReDim Value2(n - 1)
-        ReDim cultureTrtn(n - 1)
-        ReDim temp3(n - 1)
-        ' These are 1-based column positions of the header names, and the data rows are cut at the
-        ' same positions.
-        k2 = InStr(tmp, "PDAT", CompareMethod.Binary)
-        j = InStr(tmp, "HDAT", CompareMethod.Binary)
-        n2 = InStr(tmp, "SDAT", CompareMethod.Binary)
-        k = InStr(tmp, "TNAM", CompareMethod.Binary)
-
-        For l = k + 5 To tmp.Length
-            If Mid(tmp, l, 1) <> " " And Mid(tmp, l, 1) <> "." Then
-                x = l
-                Exit For
-            End If
-        Next
-        tmp = "@YEAR DOY  DAS   DAP   TNAME " & Mid((tmp), 5)
-
-        ' Keeps the first 36 characters and resumes 25 characters past SDAT.
-        tmp = Mid(tmp, 1, 36) & Mid(tmp, n2 + 25)
-        If Not (UCase(oldFile)).Contains("SEQUENCE") Then
-            tmp = Replace(tmp, "RUNNO", "RUN  ")
-        End If
-        w.WriteLine(tmp)
-
-        For l = 0 To n - 1
-            temp(l) = sr.ReadLine()
-            ' Spaces in the 25-character treatment name become underscores, so the whitespace
-            ' split below keeps it as one field.
-            temp3(l) = temp(l).Substring(k - 1, 25).Trim.Replace(" ", "_").PadRight(25)
-            cultureTrtn(l) = CInt(Strings.Right(Mid(temp(l), n2, 4), 3))
-            Value(l) = CInt(Strings.Right(Mid(temp(l), k2, 4), 3))
-            Value2(l) = CInt(Strings.Right(Mid(temp(l), j, 4), 3))
-            ' The date field spans seven digits, YYYYDDD, ending three places past the header's
-            ' start. With PDAT at column 100 the date sits in 97-103, the year in 97-100 and the
-            ' day of year in 101-103.
-            arrayLine(l) = CInt(Strings.Left(Mid(temp(l), k2 - 3, 7), 4))
-        Next
-
-        sr.Close()
-        sr.Dispose()
-
-        For k = 0 To n - 1 Step 1
-            tmp = " " & Value2(k).ToString("000") & "  " & cultureTrtn(k).ToString("000") & "   " & Value(k).ToString("000") & "   " & temp3(k) & temp(k)
-            tmp = Regex.Replace(tmp, arrayLine(k).ToString("0000") & "(?=\d\d\d)", "    ")
-            ' Removes the planting year, and the year after it, wherever either is followed by
-            ' three digits. This turns each YYYYDDD date into four spaces plus DDD, even when
-            ' harvest falls in the next year. A date two years later keeps its year.
-            tmp = Regex.Replace(tmp, arrayLine(k).ToString("0000") & "(?=\d\d\d)|" & (arrayLine(k) + 1).ToString("0000") & "(?=\d\d\d)", "    ")
-            tmp = " " & arrayLine(k) & tmp
-
-            ' Every -99 becomes "  0" of the same width, so the columns stay in place.
-            Do Until (InStr(1, tmp, "-99") = 0)
-                tmp = Replace(tmp, "-99", "  0")
-            Loop
-
-            tmp = Mid(tmp, 1, 57) & " " & Mid(tmp, n2 + 49)
-            w.WriteLine(tmp)
-        Next
-        w.Close()
-        w.Dispose()
-
-        If (IO.File.Exists("tmp2.txt")) Then
-            IO.File.Delete("tmp2.txt")
-        End If
-        System.IO.File.Copy("tmp.txt", "tmp2.txt")
-        Dim w2 As New IO.StreamWriter(newFile)
-        sr2 = New IO.StreamReader("tmp2.txt")
-        tmp = sr2.ReadLine()
-        ' Copies everything up to and including the first "@" header line.
-        Do Until tmp.Contains("@")
-            w2.WriteLine(tmp)
-            tmp = sr2.ReadLine()
-        Loop
-        w2.WriteLine(tmp)
-
-        Dim arr() As String
-        Dim continous2 As Integer
-        Dim temp4 As String
-
-        temp4 = ""
-
-        ' A blank line ends the conversion.
-        Do Until sr2.EndOfStream = True Or tmp = ""
-            temp4 = ""
-            tmp = sr2.ReadLine().Trim()
-            arr = Regex.Split(tmp, "\s+|[0-9]-")
-            '----------------------------------------------
-            'This is to calculate the continuous day from 
-            'the first day.
-            If (year = -99) Then
-                year = CInt(arr(0))
-            End If
-            'This is to leap year.
-            continous2 = CInt(arr(1)) + (CInt(arr(0)) - year) * 365
-            For j2 = year To CInt(arr(0)) - 1 Step 1
-                If (j2 Mod 4) = 0 Then
-                    continous2 += 1
+            ' The experiment code is the 8 characters starting two after the first ":", and the next 2
+            ' characters after that are copied too.
+            For i = 1 To eof.Length Step 1
+                If (Mid(eof, i, 1)) = ":" Then
+                    expNumber = Mid(eof, i + 2, 8)
+                    cultNumber = Mid(eof, i + 10, 2)
+                    Exit For
                 End If
             Next
-            arr(1) = continous2.ToString
 
-            ' The third field is overwritten with the eighth.
-            arr(2) = arr(7)
+            w.WriteLine(eof)
+            w.WriteLine()
+            w.WriteLine("*RUN  1")
+            w.WriteLine("")
+            w.WriteLine(" EXPERIMENT        : " & expNumber & " " & cultNumber & " ")
+            w.WriteLine()
+            sr.ReadLine()
+            w.WriteLine(sr.ReadLine())
 
-            For k2 = 0 To arr.Length - 1 Step 1
-                ' Every field is padded to 5 characters plus a space.
-                temp4 += arr(k2).Trim.PadRight(5)
-                temp4 += " "
+            tmp = sr.ReadLine()
+            Do Until sr.EndOfStream = True
+                Debug.WriteLine(eof)
+                eof = sr.ReadLine()
+                n += 1
+            Loop
+            sr.Close()
+
+            sr = New System.IO.StreamReader(oldFile)
+            For k = 1 To 4 Step 1
+                sr.ReadLine()
             Next
-            w2.WriteLine(temp4)
-        Loop
-        w2.Close()
-        sr2.Close()
-        w2.Dispose()
-        sr2.Dispose()
-        IO.File.Delete("tmp.txt")
-        IO.File.Delete("tmp2.txt")
+
+            ReDim temp(n - 1)
+            ReDim Value(n - 1)
+            ReDim arrayLine(n - 1)
+            ReDim Value2(n - 1)
+            ReDim cultureTrtn(n - 1)
+            ReDim temp3(n - 1)
+            ' These are 1-based column positions of the header names, and the data rows are cut at the
+            ' same positions.
+            k2 = InStr(tmp, "PDAT", CompareMethod.Binary)
+            j = InStr(tmp, "HDAT", CompareMethod.Binary)
+            n2 = InStr(tmp, "SDAT", CompareMethod.Binary)
+            k = InStr(tmp, "TNAM", CompareMethod.Binary)
+
+            For l = k + 5 To tmp.Length
+                If Mid(tmp, l, 1) <> " " And Mid(tmp, l, 1) <> "." Then
+                    x = l
+                    Exit For
+                End If
+            Next
+            tmp = "@YEAR DOY  DAS   DAP   TNAME " & Mid((tmp), 5)
+
+            ' Keeps the first 36 characters and resumes 25 characters past SDAT.
+            tmp = Mid(tmp, 1, 36) & Mid(tmp, n2 + 25)
+            If Not (UCase(oldFile)).Contains("SEQUENCE") Then
+                tmp = Replace(tmp, "RUNNO", "RUN  ")
+            End If
+            w.WriteLine(tmp)
+
+            For l = 0 To n - 1
+                temp(l) = sr.ReadLine()
+                ' Spaces in the 25-character treatment name become underscores, so the whitespace
+                ' split below keeps it as one field.
+                temp3(l) = temp(l).Substring(k - 1, 25).Trim.Replace(" ", "_").PadRight(25)
+                cultureTrtn(l) = CInt(Strings.Right(Mid(temp(l), n2, 4), 3))
+                Value(l) = CInt(Strings.Right(Mid(temp(l), k2, 4), 3))
+                Value2(l) = CInt(Strings.Right(Mid(temp(l), j, 4), 3))
+                ' The date field spans seven digits, YYYYDDD, ending three places past the header's
+                ' start. With PDAT at column 100 the date sits in 97-103, the year in 97-100 and the
+                ' day of year in 101-103.
+                arrayLine(l) = CInt(Strings.Left(Mid(temp(l), k2 - 3, 7), 4))
+            Next
+
+            sr.Close()
+            sr.Dispose()
+
+            For k = 0 To n - 1 Step 1
+                tmp = " " & Value2(k).ToString("000") & "  " & cultureTrtn(k).ToString("000") & "   " & Value(k).ToString("000") & "   " & temp3(k) & temp(k)
+                tmp = Regex.Replace(tmp, arrayLine(k).ToString("0000") & "(?=\d\d\d)", "    ")
+                ' Removes the planting year, and the year after it, wherever either is followed by
+                ' three digits. This turns each YYYYDDD date into four spaces plus DDD, even when
+                ' harvest falls in the next year. A date two years later keeps its year.
+                tmp = Regex.Replace(tmp, arrayLine(k).ToString("0000") & "(?=\d\d\d)|" & (arrayLine(k) + 1).ToString("0000") & "(?=\d\d\d)", "    ")
+                tmp = " " & arrayLine(k) & tmp
+
+                ' Every -99 becomes "  0" of the same width, so the columns stay in place.
+                Do Until (InStr(1, tmp, "-99") = 0)
+                    tmp = Replace(tmp, "-99", "  0")
+                Loop
+
+                tmp = Mid(tmp, 1, 57) & " " & Mid(tmp, n2 + 49)
+                w.WriteLine(tmp)
+            Next
+            w.Close()
+            w.Dispose()
+
+            If (IO.File.Exists("tmp2.txt")) Then
+                IO.File.Delete("tmp2.txt")
+            End If
+            System.IO.File.Copy("tmp.txt", "tmp2.txt")
+            w2 = New IO.StreamWriter(newFile)
+            sr2 = New IO.StreamReader("tmp2.txt")
+            tmp = sr2.ReadLine()
+            ' Copies everything up to and including the first "@" header line.
+            Do Until tmp.Contains("@")
+                w2.WriteLine(tmp)
+                tmp = sr2.ReadLine()
+            Loop
+            w2.WriteLine(tmp)
+
+            Dim arr() As String
+            Dim continous2 As Integer
+            Dim temp4 As String
+
+            temp4 = ""
+
+            ' A blank line ends the conversion.
+            Do Until sr2.EndOfStream = True Or tmp = ""
+                temp4 = ""
+                tmp = sr2.ReadLine().Trim()
+                arr = Regex.Split(tmp, "\s+|[0-9]-")
+                '----------------------------------------------
+                'This is to calculate the continuous day from 
+                'the first day.
+                If (year = -99) Then
+                    year = CInt(arr(0))
+                End If
+                'This is to leap year.
+                continous2 = CInt(arr(1)) + (CInt(arr(0)) - year) * 365
+                For j2 = year To CInt(arr(0)) - 1 Step 1
+                    If (j2 Mod 4) = 0 Then
+                        continous2 += 1
+                    End If
+                Next
+                arr(1) = continous2.ToString
+
+                ' The third field is overwritten with the eighth.
+                arr(2) = arr(7)
+
+                For k2 = 0 To arr.Length - 1 Step 1
+                    ' Every field is padded to 5 characters plus a space.
+                    temp4 += arr(k2).Trim.PadRight(5)
+                    temp4 += " "
+                Next
+                w2.WriteLine(temp4)
+            Loop
+            w2.Close()
+            sr2.Close()
+            w2.Dispose()
+            sr2.Dispose()
+            IO.File.Delete("tmp.txt")
+            IO.File.Delete("tmp2.txt")
+        Finally
+            sr.Dispose()
+            w.Dispose()
+            If sr2 IsNot Nothing Then sr2.Dispose()
+            If w2 IsNot Nothing Then w2.Dispose()
+        End Try
     End Sub
 
 
@@ -464,105 +473,106 @@ restart:
         Dim j As Integer
         Dim k As Integer
         Dim writer As New IO.StreamWriter(newFile)
-        k = 0
-        eof = ""
-        ' Everything before the "*EVAL" line is skipped. A file without it reaches end of file and
-        ' fails.
-        Do Until eof.Contains("*EVAL")
-            eof = reader.ReadLine()
-        Loop
+        Try
+            k = 0
+            eof = ""
+            ' Everything before the "*EVAL" line is skipped. A file without it reaches end of file and
+            ' fails.
+            Do Until eof.Contains("*EVAL")
+                eof = reader.ReadLine()
+            Loop
 
-        For j = 1 To eof.Length Step 1
-            If (Mid(eof, j, 1)) = ":" Then
-                expNumber = Mid(eof, j + 2, 8)
-                cultNumber = Mid(eof, j + 10, 2)
-                Exit For
-            End If
-        Next
-
-        writer.WriteLine(eof)
-        writer.WriteLine()
-        writer.WriteLine("*RUN  1")
-        writer.WriteLine("")
-        writer.WriteLine(" EXPERIMENT        : " & expNumber & " " & cultNumber & " ")
-
-        writer.WriteLine()
-        reader.ReadLine()
-        evaluateFile = reader.ReadLine()
-        Do Until reader.EndOfStream
-            eof = reader.ReadLine()
-            k += 1
-        Loop
-
-        reader.Close()
-        reader = New IO.StreamReader(oldFile)
-        trueName = ""
-        Dim m As Integer = 0
-        ' The header is found case-insensitively by "@RUN". Data reading continues from the line
-        ' after it.
-        Do Until trueName.ToUpper.Contains("@RUN")
-            trueName = reader.ReadLine()
-            m += 1
-        Loop
-
-        varName = Regex.Split(trueName, "\s+|[0-9]-")
-        ' The first five header tokens are replaced by fixed names, and the fifth is left empty.
-        varName(0) = "@YEAR"
-        varName(1) = "    RUN  "
-        varName(2) = " TN"
-        varName(3) = " RN"
-        varName(4) = ""
-
-        Dim j2 As Integer
-        For j2 = 5 To varName.Length - 1 Step 1
-            varName(j2) = varName(j2).Trim.PadLeft(8)
-        Next
-
-        Dim string1 As String = String.Join("", varName)
-        writer.WriteLine(string1)
-
-        Dim tmp As String
-        tmp = string1
-        Dim arr() As String
-        Dim string3 As String
-        Do Until reader.Peek = -1
-            trueName = reader.ReadLine()
-            ' Blank, "!" and "*" lines are skipped. Further "@" header lines are copied unchanged.
-            If (trueName.Trim = "") Or trueName.Contains("!") Or trueName.Contains("*") Then
-                Continue Do
-            ElseIf trueName.Contains("@") Then
-                writer.WriteLine(trueName)
-                Continue Do
-            End If
-
-
-            arr = Regex.Split(trueName.Trim, "\s+|[0-9]-")
-            string3 = arr(0).Trim
-            ' The century comes from characters 5-6 of the second field, which must be at least
-            ' six characters long. A value of 51 gives 1951, and 50 gives 2050.
-            If Val(arr(1).Trim.Substring(4, 2)) > 50 Then
-                arr(0) = " 19" & arr(1).Trim.Substring(4, 2)
-            Else
-                arr(0) = " 20" & arr(1).Trim.Substring(4, 2)
-            End If
-            ' The original first field moves to the second column, right-aligned in 8.
-            arr(1) = string3.PadLeft(8)
-            arr(2) = arr(2).Trim.PadLeft(4)
-            arr(3) = arr(3).Trim.PadLeft(3)
-            arr(4) = ""
-            For j = 5 To arr.Length - 1 Step 1
-                arr(j) = arr(j).Trim.PadLeft(8)
+            For j = 1 To eof.Length Step 1
+                If (Mid(eof, j, 1)) = ":" Then
+                    expNumber = Mid(eof, j + 2, 8)
+                    cultNumber = Mid(eof, j + 10, 2)
+                    Exit For
+                End If
             Next
 
-            string1 = String.Join("", arr)
+            writer.WriteLine(eof)
+            writer.WriteLine()
+            writer.WriteLine("*RUN  1")
+            writer.WriteLine("")
+            writer.WriteLine(" EXPERIMENT        : " & expNumber & " " & cultNumber & " ")
+
+            writer.WriteLine()
+            reader.ReadLine()
+            evaluateFile = reader.ReadLine()
+            Do Until reader.EndOfStream
+                eof = reader.ReadLine()
+                k += 1
+            Loop
+
+            reader.Close()
+            reader = New IO.StreamReader(oldFile)
+            trueName = ""
+            Dim m As Integer = 0
+            ' The header is found case-insensitively by "@RUN". Data reading continues from the line
+            ' after it.
+            Do Until trueName.ToUpper.Contains("@RUN")
+                trueName = reader.ReadLine()
+                m += 1
+            Loop
+
+            varName = Regex.Split(trueName, "\s+|[0-9]-")
+            ' The first five header tokens are replaced by fixed names, and the fifth is left empty.
+            varName(0) = "@YEAR"
+            varName(1) = "    RUN  "
+            varName(2) = " TN"
+            varName(3) = " RN"
+            varName(4) = ""
+
+            Dim j2 As Integer
+            For j2 = 5 To varName.Length - 1 Step 1
+                varName(j2) = varName(j2).Trim.PadLeft(8)
+            Next
+
+            Dim string1 As String = String.Join("", varName)
             writer.WriteLine(string1)
-        Loop
+
+            Dim tmp As String
+            tmp = string1
+            Dim arr() As String
+            Dim string3 As String
+            Do Until reader.Peek = -1
+                trueName = reader.ReadLine()
+                ' Blank, "!" and "*" lines are skipped. Further "@" header lines are copied unchanged.
+                If (trueName.Trim = "") Or trueName.Contains("!") Or trueName.Contains("*") Then
+                    Continue Do
+                ElseIf trueName.Contains("@") Then
+                    writer.WriteLine(trueName)
+                    Continue Do
+                End If
 
 
-        reader.Close()
-        reader.Dispose()
-        writer.Close()
-        writer.Dispose()
+                arr = Regex.Split(trueName.Trim, "\s+|[0-9]-")
+                string3 = arr(0).Trim
+                ' The century comes from characters 5-6 of the second field, which must be at least
+                ' six characters long. A value of 51 gives 1951, and 50 gives 2050.
+                If Val(arr(1).Trim.Substring(4, 2)) > 50 Then
+                    arr(0) = " 19" & arr(1).Trim.Substring(4, 2)
+                Else
+                    arr(0) = " 20" & arr(1).Trim.Substring(4, 2)
+                End If
+                ' The original first field moves to the second column, right-aligned in 8.
+                arr(1) = string3.PadLeft(8)
+                arr(2) = arr(2).Trim.PadLeft(4)
+                arr(3) = arr(3).Trim.PadLeft(3)
+                arr(4) = ""
+                For j = 5 To arr.Length - 1 Step 1
+                    arr(j) = arr(j).Trim.PadLeft(8)
+                Next
+
+                string1 = String.Join("", arr)
+                writer.WriteLine(string1)
+            Loop
+        Finally
+            reader.Close()
+            reader.Dispose()
+            writer.Close()
+            writer.Dispose()
+        End Try
     End Sub
 
     Public Sub formatNitrogenFile(oldFile As String, newFile As String)
