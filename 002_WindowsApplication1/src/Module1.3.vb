@@ -98,7 +98,7 @@ Module Module1
             Next J
             K = J - Z
             path = RTrim(path & Mid(card, 8, T))
-            exec = RTrim(Mid(card, Z + 1, K))
+            exec = Trim(Mid(card, Z + 1, K))
             If Mid(path, Len(path), 1) = "\" Then path = Mid(path, 1, Len(path) - 1)
         ElseIf EOF(100) = True Then
             FileClose(100)
@@ -187,10 +187,10 @@ Module Module1
             EXECE4 = E5 - E4
 Labelx:
             ' --------------------------------------------------
-            If EXECE1 > 3 Then exec1 = RTrim(Mid(card, Z + 1, EXECE1))
-            If EXECE2 > 3 Then exec2 = RTrim(Mid(card, E2 + 1, EXECE2))
-            If EXECE3 > 3 Then exec3 = RTrim(Mid(card, E3 + 1, EXECE3))
-            If EXECE4 > 3 Then exec4 = RTrim(Mid(card, E4 + 1, EXECE4))
+            If EXECE1 > 3 Then exec1 = Trim(Mid(card, Z + 1, EXECE1))
+            If EXECE2 > 3 Then exec2 = Trim(Mid(card, E2 + 1, EXECE2))
+            If EXECE3 > 3 Then exec3 = Trim(Mid(card, E3 + 1, EXECE3))
+            If EXECE4 > 3 Then exec4 = Trim(Mid(card, E4 + 1, EXECE4))
             If Mid(path, Len(path), 1) = "\" Then path = Mid(path, 1, Len(path) - 1)
         ElseIf EOF(100) = True Then
             FileClose(100)
@@ -245,6 +245,8 @@ Labelx:
             ' Reads at most three characters after the E. Val("-02") gives -2.
             E = Val(Mid(TEMP, ENPEP + 1, 3))
             K = 0
+            ' With no point in the number, the point stands just before the E.
+            L = ENPEP
             fractional = "                             "
             For J = 1 To ENPEP - 1
                 If Mid(TEMP, J, 1) = "." Then L = J Else K = K + 1 : Mid(fractional, K, 1) = Mid(TEMP, J, 1)
@@ -260,12 +262,16 @@ Labelx:
             Else
                 JKLM = L - 1
                 INTEGRAL1 = E + JKLM : P = 0
+                ' "1.5E+02" needs the digits 150: zeros fill up to the point, which follows digit
+                ' INTEGRAL1.
+                If Len(fractional) < INTEGRAL1 Then fractional = fractional & StrDup(CInt(INTEGRAL1 - Len(fractional)), "0")
+                integral = Space(Len(fractional) + 1)
                 For K = 1 To Len(fractional)
                     P = P + 1
                     If K = INTEGRAL1 Then
-                        Mid(integral, P, 1) = Mid(fractional, J, 1) : P = P + 1
+                        Mid(integral, P, 1) = Mid(fractional, K, 1) : P = P + 1
                         Mid(integral, P, 1) = "."
-                    Else : K = K + 1 : Mid(integral, P, 1) = Mid(TEMP, J, 1)
+                    Else : Mid(integral, P, 1) = Mid(fractional, K, 1)
                     End If
                 Next K
             End If

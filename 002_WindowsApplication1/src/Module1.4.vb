@@ -153,12 +153,13 @@ CommentCheck:
 
         FileOpen(10, File(1), OpenMode.Input)
 FindFirst:
-        Do While Left(Tmp, 1) <> "@"
+        ' A file without an @ line (or an empty one) holds no combinations.
+        Do While Left(Tmp, 1) <> "@" And Not EOF(10)
             Tmp = LineInput(10)
         Loop
 
 FindEnd:
-        Do While Left(Tmp, 1) = "!"
+        Do While Left(Tmp, 1) = "!" And Not EOF(10)
             Tmp = LineInput(10)
         Loop
         Xfilenumtot = 0
@@ -265,7 +266,7 @@ Checkrest:
         ' and Meas 5 give -10 below.
         If Val(Sim) < 100 And Val(Meas) > 300 Then u = CStr(Val(Sim) - Val(Meas) + 365)
 
-        If Val(Sim) > 300 And Val(Meas) < 300 Then u = CStr(Val(Sim) - Val(Meas) - 365)
+        If Val(Sim) > 300 And Val(Meas) < 100 Then u = CStr(Val(Sim) - Val(Meas) - 365)
 
         If Val(Meas) > -99 And Val(Sim) > -99 Then
             If u > U3 Then U3 = u

@@ -98,7 +98,8 @@ Partial Module Module1
             If Buffcount > 0 Then
 ' Blank lines (two characters or fewer once trimmed), "*" and "!" comment lines and later "@"
 ' header lines are skipped without counting as rows.
-l64_1:          Buffer = LineInput(2) & "  "
+l64_1:          If EOF(2) Then Exit Do
+                Buffer = LineInput(2) & "  "
                 Trimbuffer = LTrim(Buffer)
                 Trimbuffer = RTrim(Trimbuffer)
                 Lenout = Len(Trimbuffer)

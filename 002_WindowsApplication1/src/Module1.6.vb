@@ -32,7 +32,8 @@ Partial Module Module1
             Exit Sub
         End If
 
-        'Find the next space after the one just found!
+        'Find the next space after the one just found! With none, the field ends with the line.
+        dataend = Len(Dataline) + 1
         For i = datastart To Len(Dataline)
             If Mid(Dataline, i, 1) = " " Then
                 dataend = i
@@ -42,8 +43,8 @@ Partial Module Module1
 
         Numstring = "-99"
 
-        'Do the following only if all cases do not find dataend in the first loop
-        If datastart >= (Len(Dataline) - 5) Then Exit Sub
+        'A field that would start past the end of the line (after a trailing blank) is missing
+        If datastart > Len(Dataline) Then Exit Sub
 
         If dataend - datastart <= 0 Then
             PrintLine(11, "  Some error in reading Evaluate.out!")
@@ -97,8 +98,8 @@ Partial Module Module1
         Call GETPATH("TOE", Cfgpath, Exec1, Cfg)
         If Cfgpath <> "NOT FOUND" Then Ieditor = System.IO.Path.Combine(Configdir, Trim(Cfgpath), Exec1) & " "
 
-        'Batch file: crop and cultivar from its first line
-        If Len(Trim(File(1))) = 0 OrElse Not New System.IO.FileInfo(File(1)).Exists Then
+        'Batch file: crop and cultivar from its first line; an empty file counts as missing
+        If Len(Trim(File(1))) = 0 OrElse Not New System.IO.FileInfo(File(1)).Exists OrElse New System.IO.FileInfo(File(1)).Length = 0 Then
             Batchfilemissing = "Y"
             PrintLine(11, "    Batch file " & File(1) & " not found!")
             FileClose(11)

@@ -56,6 +56,21 @@ Public Class CalibrationTests
         Assert.Contains(Gcoeffstrbest, IO.File.ReadAllText("Gencalc2.cul"))
     End Sub
 
+    ' Treatment 2 of UFGA8201 planted on day 180 and measured mature on day 298, so that the model
+    ' puts maturity on either side of day 300 of the same year.
+    <Fact>
+    Public Sub RunScoresMaturityLateInTheYear()
+        Dim Form As fGencalc = Start()
+        fGencalc.DefInstance = Form
+        IO.File.WriteAllText("UFGA8201.MZX", IO.File.ReadAllText("UFGA8201.MZX").Replace(" 2  130 ", " 2  180 "))
+        IO.File.WriteAllText("UFGA8201.MZA", IO.File.ReadAllText("UFGA8201.MZA").Replace("    2   177   258", "    2   228   298"))
+        Form.MenuItem28.PerformClick()
+        ' Errors of a few days, none of a year.
+        Dim Runs() As String = IO.File.ReadAllLines("GENCALC2.REX").Where(Function(L) Left(L, 1) = " ").ToArray()
+        Assert.Equal(10, Runs.Length)
+        Assert.All(Runs, Sub(L) Assert.InRange(Val(Mid(L, 17, 6)), 0, 30))
+    End Sub
+
     <Fact>
     Public Sub CancelStopsTheRuns()
         Dim Form As fGencalc = Start()

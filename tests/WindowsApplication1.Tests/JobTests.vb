@@ -145,4 +145,17 @@ Public Class JobTests
         Assert.Equal(Folder, CurDir())
     End Sub
 
+    ' The batch file left without its @ line, then emptied, in the editor.
+    <Fact>
+    Public Sub ReinitializeTakesABatchFileWithoutEntries()
+        Dim Form As fGencalc = Start()
+        IO.File.WriteAllLines("SAMPLE.MZB", IO.File.ReadAllLines("SAMPLE.MZB").Where(Function(L) Left(L, 1) <> "@"))
+        Form.MenuItem86.PerformClick()
+        Assert.Equal(0, Xfilenum)
+        Assert.Equal("0", Form.tbxRuns.Text)
+        IO.File.WriteAllText("SAMPLE.MZB", "")
+        Form.MenuItem86.PerformClick()
+        Assert.Equal("Y", Batchfilemissing)
+    End Sub
+
 End Class

@@ -56,6 +56,12 @@ Public Class ParsingTests
         Assert.Equal("C:\DSSAT45\GENOTYPE", Folder)
         GETPATH("TOE", Folder, Exec, Cfg)
         Assert.Equal("NOT FOUND", Folder)
+        ' Two blanks before a program name.
+        GETPATH("GRA", Folder, Exec, Cfg)
+        Assert.Equal("GRAPH.EXE", Exec)
+        Dim Exec2 As String = "", Other As String = ""
+        GETPATHL("MWH", Folder, Exec, Exec2, Other, Other, Cfg)
+        Assert.Equal({"DSCSM045.EXE", "WHCER045"}, {Exec, Exec2})
     End Sub
 
     <Fact>
@@ -66,6 +72,27 @@ Public Class ParsingTests
         Readevaluate()
         Assert.Equal("Y", Evalerror)
         Assert.Equal(0, Evalnum)
+    End Sub
+
+    ' Evaluate.out of a model run with no rows, ending with a blank and a comment line.
+    <Fact>
+    Public Sub ReadevaluateStopsAtTrailingBlankAndCommentLines()
+        NewFolder(False)
+        IO.File.WriteAllLines("Evaluate.out", {"*EVALUATION : TEST", "", "@RUN EXCODE        TN RN CR ADATS ADATM", "", "! end"})
+        LogWrite = "N" : Evalerror = "N" : Evalnum = 0 : Targetabv = "ADATS"
+        Readevaluate()
+        Assert.Equal("N", Evalerror)
+        Assert.Equal(0, Evalnum)
+    End Sub
+
+    ' A field that ends its line is read whole; a value with an exponent is written out in full.
+    <Fact>
+    Public Sub EvaluateFieldsAreReadAndWrittenWhole()
+        Datanumstring(" 1 UFGA8201MZ", 2)
+        Assert.Equal("UFGA8201MZ", Numstring)
+        Dim Value As String = "1.5E+02"
+        STRING5(Value)
+        Assert.Equal("150.0", Value)
     End Sub
 
 End Class
