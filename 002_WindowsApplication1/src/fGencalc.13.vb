@@ -10,34 +10,38 @@ Partial Friend Class fGencalc
     Private Sub MenuItem40_Click(ByVal sender As Object, ByVal e As System.EventArgs) Handles MenuItem40.Click
         'Open log file
         FileOpen(11, Genlogfile, OpenMode.Append)
+        Try
 
-        'write a blank line in the log file
-        PrintLine(11, " ")
+            'write a blank line in the log file
+            PrintLine(11, " ")
 
-        'load GENCALC's main I/O spreadsheet
-        PrintLine(11, "  Loading " & Exp(1))
-        ' No space is inserted between Ieditor and the file name, so Ieditor must already end with
-        ' whatever separator the command line needs.
-        Edit = Ieditor & Exp(1)
-        ' Shell starts the editor and returns its process ID at once without waiting, so the
-        ' "completed" line below is logged as soon as the editor is launched, not when it is
-        ' closed.
-        Response = Shell(Edit, AppWinStyle.NormalFocus)
-        PrintLine(11, "  Loading " & Exp(1) & " completed.")
+            'load GENCALC's main I/O spreadsheet
+            PrintLine(11, "  Loading " & Exp(1))
+            ' No space is inserted between Ieditor and the file name, so Ieditor must already end with
+            ' whatever separator the command line needs.
+            Edit = Ieditor & Exp(1)
+            ' Shell starts the editor and returns its process ID at once without waiting, so the
+            ' "completed" line below is logged as soon as the editor is launched, not when it is
+            ' closed.
+            Response = Shell(Edit, AppWinStyle.NormalFocus)
+            PrintLine(11, "  Loading " & Exp(1) & " completed.")
 
-        'set Lenx to length of the Main I/O spreadsheet
-        Lenx = Len(Trim(Exp(1)))
+            'set Lenx to length of the Main I/O spreadsheet
+            Lenx = Len(Trim(Exp(1)))
 
-        'display number of runs that will be executed
-        tbxRuns.Text = Loopnumtotsum * Xfilenum * Econum * (RulerControl + 1) * (RulecControl + 1)
-        ' The run count above is the product of all factors, and the two control values get 1
-        ' added so a 0 still counts as one pass. For example 2 * 3 * 1 * (1 + 1) * (0 + 1) = 12.
-        ' The product is converted to text implicitly.
-        Label3.Visible = True
-        tbxRuns.Visible = True
+            'display number of runs that will be executed
+            tbxRuns.Text = Loopnumtotsum * Xfilenum * Econum * (RulerControl + 1) * (RulecControl + 1)
+            ' The run count above is the product of all factors, and the two control values get 1
+            ' added so a 0 still counts as one pass. For example 2 * 3 * 1 * (1 + 1) * (0 + 1) = 12.
+            ' The product is converted to text implicitly.
+            Label3.Visible = True
+            tbxRuns.Visible = True
 
-        'close log file
-        FileClose(11)
+            'close log file
+            FileClose(11)
+        Finally
+            FileClose(11)
+        End Try
 
     End Sub
 
@@ -52,31 +56,35 @@ Partial Friend Class fGencalc
 
         'Open log file
         FileOpen(11, Genlogfile, OpenMode.Append)
+        Try
 
-        'set Lenx to length of the Main I/O spreadsheet
-        'exclusive of the trailing 'A'.
-        Lenx = Len(Trim(Exp(1)))
+            'set Lenx to length of the Main I/O spreadsheet
+            'exclusive of the trailing 'A'.
+            Lenx = Len(Trim(Exp(1)))
 
-        'write a blank line in the log file
-        PrintLine(11, " ")
+            'write a blank line in the log file
+            PrintLine(11, " ")
 
-        'load GENCALC's main I/O spreadsheet exclusive of
-        'the trailing 'A'.
-        PrintLine(11, "  Loading " & Mid(Exp(1), 1, Lenx - 1) & "A")
-        ' Mid keeps the first Lenx - 1 characters and "A" takes the place of the last one, so
-        ' "ABC1" becomes "ABCA". Lenx comes from the trimmed name while Mid reads the untrimmed
-        ' one, so they line up only when Exp(1) has no leading spaces.
-        Edit = Ieditor & Mid(Exp(1), 1, Lenx - 1) & "A"
-        Response = Shell(Edit, AppWinStyle.NormalFocus)
-        PrintLine(11, "  Loading " & Mid(Exp(1), 1, Lenx - 1) & "A completed.")
+            'load GENCALC's main I/O spreadsheet exclusive of
+            'the trailing 'A'.
+            PrintLine(11, "  Loading " & Mid(Exp(1), 1, Lenx - 1) & "A")
+            ' Mid keeps the first Lenx - 1 characters and "A" takes the place of the last one, so
+            ' "ABC1" becomes "ABCA". Lenx comes from the trimmed name while Mid reads the untrimmed
+            ' one, so they line up only when Exp(1) has no leading spaces.
+            Edit = Ieditor & Mid(Exp(1), 1, Lenx - 1) & "A"
+            Response = Shell(Edit, AppWinStyle.NormalFocus)
+            PrintLine(11, "  Loading " & Mid(Exp(1), 1, Lenx - 1) & "A completed.")
 
-        'display number of runs that will be executed
-        tbxRuns.Text = Loopnumtotsum * Xfilenum * Econum * (RulerControl + 1) * (RulecControl + 1)
-        Label3.Visible = True
-        tbxRuns.Visible = True
+            'display number of runs that will be executed
+            tbxRuns.Text = Loopnumtotsum * Xfilenum * Econum * (RulerControl + 1) * (RulecControl + 1)
+            Label3.Visible = True
+            tbxRuns.Visible = True
 
-        'close log file
-        FileClose(11)
+            'close log file
+            FileClose(11)
+        Finally
+            FileClose(11)
+        End Try
     End Sub
 
     ''' <summary>
@@ -90,29 +98,33 @@ Partial Friend Class fGencalc
 
         'Open log file
         FileOpen(11, Genlogfile, OpenMode.Append)
+        Try
 
-        'set Lenx to length of the Main I/O spreadsheet
-        'exclusive of the trailing 'A'.
-        Lenx = Len(Trim(Exp(2)))
+            'set Lenx to length of the Main I/O spreadsheet
+            'exclusive of the trailing 'A'.
+            Lenx = Len(Trim(Exp(2)))
 
-        'write a blank line in the log file
-        PrintLine(11, " ")
+            'write a blank line in the log file
+            PrintLine(11, " ")
 
-        'load GENCALC's main I/O spreadsheet exclusive of
-        'the trailing 'A'.
-        PrintLine(11, "  Loading " & Mid(Exp(2), 1, Lenx - 1) & "A")
-        ' The last character of Exp(2) is replaced by "A", so "XYZ2" becomes "XYZA".
-        Edit = Ieditor & Mid(Exp(2), 1, Lenx - 1) & "A"
-        Response = Shell(Edit, AppWinStyle.NormalFocus)
-        PrintLine(11, "  Loading " & Mid(Exp(2), 1, Lenx - 1) & "A completed.")
+            'load GENCALC's main I/O spreadsheet exclusive of
+            'the trailing 'A'.
+            PrintLine(11, "  Loading " & Mid(Exp(2), 1, Lenx - 1) & "A")
+            ' The last character of Exp(2) is replaced by "A", so "XYZ2" becomes "XYZA".
+            Edit = Ieditor & Mid(Exp(2), 1, Lenx - 1) & "A"
+            Response = Shell(Edit, AppWinStyle.NormalFocus)
+            PrintLine(11, "  Loading " & Mid(Exp(2), 1, Lenx - 1) & "A completed.")
 
-        'display number of runs that will be executed
-        tbxRuns.Text = Loopnumtotsum * Xfilenum * Econum * (RulerControl + 1) * (RulecControl + 1)
-        Label3.Visible = True
-        tbxRuns.Visible = True
+            'display number of runs that will be executed
+            tbxRuns.Text = Loopnumtotsum * Xfilenum * Econum * (RulerControl + 1) * (RulecControl + 1)
+            Label3.Visible = True
+            tbxRuns.Visible = True
 
-        'close log file
-        FileClose(11)
+            'close log file
+            FileClose(11)
+        Finally
+            FileClose(11)
+        End Try
     End Sub
 
     ''' <summary>
@@ -121,23 +133,27 @@ Partial Friend Class fGencalc
     Private Sub MenuItem44_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles MenuItem44.Click
         'Open log file
         FileOpen(11, Genlogfile, OpenMode.Append)
+        Try
 
-        'write a blank line in the log file
-        PrintLine(11, " ")
+            'write a blank line in the log file
+            PrintLine(11, " ")
 
-        'load GENCALC's main I/O spreadsheet
-        PrintLine(11, "  Loading " & Exp(3))
-        Edit = Ieditor & Exp(3)
-        Response = Shell(Edit, AppWinStyle.NormalFocus)
-        PrintLine(11, "  Loading " & Exp(3) & " completed.")
+            'load GENCALC's main I/O spreadsheet
+            PrintLine(11, "  Loading " & Exp(3))
+            Edit = Ieditor & Exp(3)
+            Response = Shell(Edit, AppWinStyle.NormalFocus)
+            PrintLine(11, "  Loading " & Exp(3) & " completed.")
 
-        'display number of runs that will be executed
-        tbxRuns.Text = Loopnumtotsum * Xfilenum * Econum * (RulerControl + 1) * (RulecControl + 1)
-        Label3.Visible = True
-        tbxRuns.Visible = True
+            'display number of runs that will be executed
+            tbxRuns.Text = Loopnumtotsum * Xfilenum * Econum * (RulerControl + 1) * (RulecControl + 1)
+            Label3.Visible = True
+            tbxRuns.Visible = True
 
-        'close log file
-        FileClose(11)
+            'close log file
+            FileClose(11)
+        Finally
+            FileClose(11)
+        End Try
     End Sub
 
     ''' <summary>
@@ -151,28 +167,32 @@ Partial Friend Class fGencalc
 
         'Open log file
         FileOpen(11, Genlogfile, OpenMode.Append)
+        Try
 
-        'set Lenx to length of the Main I/O spreadsheet
-        'exclusive of the trailing 'A'.
-        Lenx = Len(Trim(Exp(3)))
+            'set Lenx to length of the Main I/O spreadsheet
+            'exclusive of the trailing 'A'.
+            Lenx = Len(Trim(Exp(3)))
 
-        'write a blank line in the log file
-        PrintLine(11, " ")
+            'write a blank line in the log file
+            PrintLine(11, " ")
 
-        'load GENCALC's main I/O spreadsheet exclusive of
-        'the trailing 'A'.
-        PrintLine(11, "  Loading " & Mid(Exp(3), 1, Lenx - 1) & "A")
-        Edit = Ieditor & Mid(Exp(3), 1, Lenx - 1) & "A"
-        Response = Shell(Edit, AppWinStyle.NormalFocus)
-        PrintLine(11, "  Loading " & Mid(Exp(3), 1, Lenx - 1) & "A completed.")
+            'load GENCALC's main I/O spreadsheet exclusive of
+            'the trailing 'A'.
+            PrintLine(11, "  Loading " & Mid(Exp(3), 1, Lenx - 1) & "A")
+            Edit = Ieditor & Mid(Exp(3), 1, Lenx - 1) & "A"
+            Response = Shell(Edit, AppWinStyle.NormalFocus)
+            PrintLine(11, "  Loading " & Mid(Exp(3), 1, Lenx - 1) & "A completed.")
 
-        'display number of runs that will be executed
-        tbxRuns.Text = Loopnumtotsum * Xfilenum * Econum * (RulerControl + 1) * (RulecControl + 1)
-        Label3.Visible = True
-        tbxRuns.Visible = True
+            'display number of runs that will be executed
+            tbxRuns.Text = Loopnumtotsum * Xfilenum * Econum * (RulerControl + 1) * (RulecControl + 1)
+            Label3.Visible = True
+            tbxRuns.Visible = True
 
-        'close log file
-        FileClose(11)
+            'close log file
+            FileClose(11)
+        Finally
+            FileClose(11)
+        End Try
     End Sub
 
     ''' <summary>
@@ -181,23 +201,27 @@ Partial Friend Class fGencalc
     Private Sub MenuItem47_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles MenuItem47.Click
         'Open log file
         FileOpen(11, Genlogfile, OpenMode.Append)
+        Try
 
-        'write a blank line in the log file
-        PrintLine(11, " ")
+            'write a blank line in the log file
+            PrintLine(11, " ")
 
-        'load GENCALC's main I/O spreadsheet
-        PrintLine(11, "  Loading " & Exp(4))
-        Edit = Ieditor & Exp(4)
-        Response = Shell(Edit, AppWinStyle.NormalFocus)
-        PrintLine(11, "  Loading " & Exp(4) & " completed.")
+            'load GENCALC's main I/O spreadsheet
+            PrintLine(11, "  Loading " & Exp(4))
+            Edit = Ieditor & Exp(4)
+            Response = Shell(Edit, AppWinStyle.NormalFocus)
+            PrintLine(11, "  Loading " & Exp(4) & " completed.")
 
-        'display number of runs that will be executed
-        tbxRuns.Text = Loopnumtotsum * Xfilenum * Econum * (RulerControl + 1) * (RulecControl + 1)
-        Label3.Visible = True
-        tbxRuns.Visible = True
+            'display number of runs that will be executed
+            tbxRuns.Text = Loopnumtotsum * Xfilenum * Econum * (RulerControl + 1) * (RulecControl + 1)
+            Label3.Visible = True
+            tbxRuns.Visible = True
 
-        'close log file
-        FileClose(11)
+            'close log file
+            FileClose(11)
+        Finally
+            FileClose(11)
+        End Try
     End Sub
 
     ''' <summary>
@@ -211,28 +235,32 @@ Partial Friend Class fGencalc
 
         'Open log file
         FileOpen(11, Genlogfile, OpenMode.Append)
+        Try
 
-        'set Lenx to length of the Main I/O spreadsheet
-        'exclusive of the trailing 'A'.
-        Lenx = Len(Trim(Exp(4)))
+            'set Lenx to length of the Main I/O spreadsheet
+            'exclusive of the trailing 'A'.
+            Lenx = Len(Trim(Exp(4)))
 
-        'write a blank line in the log file
-        PrintLine(11, " ")
+            'write a blank line in the log file
+            PrintLine(11, " ")
 
-        'load GENCALC's main I/O spreadsheet exclusive of
-        'the trailing 'A'.
-        PrintLine(11, "  Loading " & Mid(Exp(4), 1, Lenx - 1) & "A")
-        Edit = Ieditor & Mid(Exp(4), 1, Lenx - 1) & "A"
-        Response = Shell(Edit, AppWinStyle.NormalFocus)
-        PrintLine(11, "  Loading " & Mid(Exp(4), 1, Lenx - 1) & "A completed.")
+            'load GENCALC's main I/O spreadsheet exclusive of
+            'the trailing 'A'.
+            PrintLine(11, "  Loading " & Mid(Exp(4), 1, Lenx - 1) & "A")
+            Edit = Ieditor & Mid(Exp(4), 1, Lenx - 1) & "A"
+            Response = Shell(Edit, AppWinStyle.NormalFocus)
+            PrintLine(11, "  Loading " & Mid(Exp(4), 1, Lenx - 1) & "A completed.")
 
-        'display number of runs that will be executed
-        tbxRuns.Text = Loopnumtotsum * Xfilenum * Econum * (RulerControl + 1) * (RulecControl + 1)
-        Label3.Visible = True
-        tbxRuns.Visible = True
+            'display number of runs that will be executed
+            tbxRuns.Text = Loopnumtotsum * Xfilenum * Econum * (RulerControl + 1) * (RulecControl + 1)
+            Label3.Visible = True
+            tbxRuns.Visible = True
 
-        'close log file
-        FileClose(11)
+            'close log file
+            FileClose(11)
+        Finally
+            FileClose(11)
+        End Try
     End Sub
 
     ''' <summary>
@@ -241,23 +269,27 @@ Partial Friend Class fGencalc
     Private Sub MenuItem50_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles MenuItem50.Click
         'Open log file
         FileOpen(11, Genlogfile, OpenMode.Append)
+        Try
 
-        'write a blank line in the log file
-        PrintLine(11, " ")
+            'write a blank line in the log file
+            PrintLine(11, " ")
 
-        'load GENCALC's main I/O spreadsheet
-        PrintLine(11, "  Loading " & Exp(5))
-        Edit = Ieditor & Exp(5)
-        Response = Shell(Edit, AppWinStyle.NormalFocus)
-        PrintLine(11, "  Loading " & Exp(5) & " completed.")
+            'load GENCALC's main I/O spreadsheet
+            PrintLine(11, "  Loading " & Exp(5))
+            Edit = Ieditor & Exp(5)
+            Response = Shell(Edit, AppWinStyle.NormalFocus)
+            PrintLine(11, "  Loading " & Exp(5) & " completed.")
 
-        'display number of runs that will be executed
-        tbxRuns.Text = Loopnumtotsum * Xfilenum * Econum * (RulerControl + 1) * (RulecControl + 1)
-        Label3.Visible = True
-        tbxRuns.Visible = True
+            'display number of runs that will be executed
+            tbxRuns.Text = Loopnumtotsum * Xfilenum * Econum * (RulerControl + 1) * (RulecControl + 1)
+            Label3.Visible = True
+            tbxRuns.Visible = True
 
-        'close log file
-        FileClose(11)
+            'close log file
+            FileClose(11)
+        Finally
+            FileClose(11)
+        End Try
     End Sub
 
     ''' <summary>
@@ -271,28 +303,32 @@ Partial Friend Class fGencalc
 
         'Open log file
         FileOpen(11, Genlogfile, OpenMode.Append)
+        Try
 
-        'set Lenx to length of the Main I/O spreadsheet
-        'exclusive of the trailing 'A'.
-        Lenx = Len(Trim(Exp(5)))
+            'set Lenx to length of the Main I/O spreadsheet
+            'exclusive of the trailing 'A'.
+            Lenx = Len(Trim(Exp(5)))
 
-        'write a blank line in the log file
-        PrintLine(11, " ")
+            'write a blank line in the log file
+            PrintLine(11, " ")
 
-        'load GENCALC's main I/O spreadsheet exclusive of
-        'the trailing 'A'.
-        PrintLine(11, "  Loading " & Mid(Exp(5), 1, Lenx - 1) & "A")
-        Edit = Ieditor & Mid(Exp(5), 1, Lenx - 1) & "A"
-        Response = Shell(Edit, AppWinStyle.NormalFocus)
-        PrintLine(11, "  Loading " & Mid(Exp(5), 1, Lenx - 1) & "A completed.")
+            'load GENCALC's main I/O spreadsheet exclusive of
+            'the trailing 'A'.
+            PrintLine(11, "  Loading " & Mid(Exp(5), 1, Lenx - 1) & "A")
+            Edit = Ieditor & Mid(Exp(5), 1, Lenx - 1) & "A"
+            Response = Shell(Edit, AppWinStyle.NormalFocus)
+            PrintLine(11, "  Loading " & Mid(Exp(5), 1, Lenx - 1) & "A completed.")
 
-        'display number of runs that will be executed
-        tbxRuns.Text = Loopnumtotsum * Xfilenum * Econum * (RulerControl + 1) * (RulecControl + 1)
-        Label3.Visible = True
-        tbxRuns.Visible = True
+            'display number of runs that will be executed
+            tbxRuns.Text = Loopnumtotsum * Xfilenum * Econum * (RulerControl + 1) * (RulecControl + 1)
+            Label3.Visible = True
+            tbxRuns.Visible = True
 
-        'close log file
-        FileClose(11)
+            'close log file
+            FileClose(11)
+        Finally
+            FileClose(11)
+        End Try
     End Sub
 
     ''' <summary>
@@ -301,23 +337,27 @@ Partial Friend Class fGencalc
     Private Sub MenuItem53_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles MenuItem53.Click
         'Open log file
         FileOpen(11, Genlogfile, OpenMode.Append)
+        Try
 
-        'write a blank line in the log file
-        PrintLine(11, " ")
+            'write a blank line in the log file
+            PrintLine(11, " ")
 
-        'load GENCALC's main I/O spreadsheet
-        PrintLine(11, "  Loading " & Exp(6))
-        Edit = Ieditor & Exp(6)
-        Response = Shell(Edit, AppWinStyle.NormalFocus)
-        PrintLine(11, "  Loading " & Exp(6) & " completed")
+            'load GENCALC's main I/O spreadsheet
+            PrintLine(11, "  Loading " & Exp(6))
+            Edit = Ieditor & Exp(6)
+            Response = Shell(Edit, AppWinStyle.NormalFocus)
+            PrintLine(11, "  Loading " & Exp(6) & " completed")
 
-        'display number of runs that will be executed
-        tbxRuns.Text = Loopnumtotsum * Xfilenum * Econum * (RulerControl + 1) * (RulecControl + 1)
-        Label3.Visible = True
-        tbxRuns.Visible = True
+            'display number of runs that will be executed
+            tbxRuns.Text = Loopnumtotsum * Xfilenum * Econum * (RulerControl + 1) * (RulecControl + 1)
+            Label3.Visible = True
+            tbxRuns.Visible = True
 
-        'close log file
-        FileClose(11)
+            'close log file
+            FileClose(11)
+        Finally
+            FileClose(11)
+        End Try
     End Sub
 
     ''' <summary>
@@ -331,28 +371,32 @@ Partial Friend Class fGencalc
 
         'Open log file
         FileOpen(11, Genlogfile, OpenMode.Append)
+        Try
 
-        'set Lenx to length of the Main I/O spreadsheet
-        'exclusive of the trailing 'A'.
-        Lenx = Len(Trim(Exp(6)))
+            'set Lenx to length of the Main I/O spreadsheet
+            'exclusive of the trailing 'A'.
+            Lenx = Len(Trim(Exp(6)))
 
-        'write a blank line in the log file
-        PrintLine(11, " ")
+            'write a blank line in the log file
+            PrintLine(11, " ")
 
-        'load GENCALC's main I/O spreadsheet exclusive of
-        'the trailing 'A'.
-        PrintLine(11, "  Loading " & Mid(Exp(6), 1, Lenx - 1) & "A")
-        Edit = Ieditor & Mid(Exp(6), 1, Lenx - 1) & "A"
-        Response = Shell(Edit, AppWinStyle.NormalFocus)
-        PrintLine(11, "  Loading " & Mid(Exp(6), 1, Lenx - 1) & "A completed.")
+            'load GENCALC's main I/O spreadsheet exclusive of
+            'the trailing 'A'.
+            PrintLine(11, "  Loading " & Mid(Exp(6), 1, Lenx - 1) & "A")
+            Edit = Ieditor & Mid(Exp(6), 1, Lenx - 1) & "A"
+            Response = Shell(Edit, AppWinStyle.NormalFocus)
+            PrintLine(11, "  Loading " & Mid(Exp(6), 1, Lenx - 1) & "A completed.")
 
-        'display number of runs that will be executed
-        tbxRuns.Text = Loopnumtotsum * Xfilenum * Econum * (RulerControl + 1) * (RulecControl + 1)
-        Label3.Visible = True
-        tbxRuns.Visible = True
+            'display number of runs that will be executed
+            tbxRuns.Text = Loopnumtotsum * Xfilenum * Econum * (RulerControl + 1) * (RulecControl + 1)
+            Label3.Visible = True
+            tbxRuns.Visible = True
 
-        'close log file
-        FileClose(11)
+            'close log file
+            FileClose(11)
+        Finally
+            FileClose(11)
+        End Try
     End Sub
 
     ''' <summary>
@@ -361,23 +405,27 @@ Partial Friend Class fGencalc
     Private Sub MenuItem56_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles MenuItem56.Click
         'Open log file
         FileOpen(11, Genlogfile, OpenMode.Append)
+        Try
 
-        'write a blank line in the log file
-        PrintLine(11, " ")
+            'write a blank line in the log file
+            PrintLine(11, " ")
 
-        'load GENCALC's main I/O spreadsheet
-        PrintLine(11, "  Loading " & Exp(7))
-        Edit = Ieditor & Exp(7)
-        Response = Shell(Edit, AppWinStyle.NormalFocus)
-        PrintLine(11, "  Loading " & Exp(7) & " completed.")
+            'load GENCALC's main I/O spreadsheet
+            PrintLine(11, "  Loading " & Exp(7))
+            Edit = Ieditor & Exp(7)
+            Response = Shell(Edit, AppWinStyle.NormalFocus)
+            PrintLine(11, "  Loading " & Exp(7) & " completed.")
 
-        'display number of runs that will be executed
-        tbxRuns.Text = Loopnumtotsum * Xfilenum * Econum * (RulerControl + 1) * (RulecControl + 1)
-        Label3.Visible = True
-        tbxRuns.Visible = True
+            'display number of runs that will be executed
+            tbxRuns.Text = Loopnumtotsum * Xfilenum * Econum * (RulerControl + 1) * (RulecControl + 1)
+            Label3.Visible = True
+            tbxRuns.Visible = True
 
-        'close log file
-        FileClose(11)
+            'close log file
+            FileClose(11)
+        Finally
+            FileClose(11)
+        End Try
     End Sub
 
 End Class

@@ -10,36 +10,40 @@ Partial Friend Class fGencalc
     Private Sub MenuItem14_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles MenuItem14.Click
 
         FileOpen(11, Genlogfile, OpenMode.Append)
-        PrintLine(11, " ")
+        Try
+            PrintLine(11, " ")
 
-        PrintLine(11, "  Loading the CULTIVAR file into editor.")
-        PrintLine(11, "   Opening file 10 " & Genfile)
-        ' Opening in Append mode and closing at once creates an empty file if none exists, so the
-        ' Input open below does not throw. An empty file then reaches the EOF branch and is
-        ' reported as not present.
-        FileOpen(10, Genfile, OpenMode.Append)
-        FileClose(10)
-
-        FileOpen(10, Genfile, OpenMode.Input)
-        If EOF(10) Then
-            PrintLine(11, "    File not present")
-            PrintLine(11, "   Closing file 10 " & Genfile)
+            PrintLine(11, "  Loading the CULTIVAR file into editor.")
+            PrintLine(11, "   Opening file 10 " & Genfile)
+            ' Opening in Append mode and closing at once creates an empty file if none exists, so the
+            ' Input open below does not throw. An empty file then reaches the EOF branch and is
+            ' reported as not present.
+            FileOpen(10, Genfile, OpenMode.Append)
             FileClose(10)
-            MsgBoxText = Genfile & " not present"
-            MsgBox(MsgBoxText, MsgBoxStyle.OkOnly + MsgBoxStyle.Information, "Gencalc2")
-            PrintLine(11, "  Attempt to load CULTIVAR file completed.")
-            FileClose(11)
-        Else
-            PrintLine(11, "   Closing file 10 " & Genfile)
-            FileClose(10)
-            ' Ieditor and the file name are joined with no separator, so Ieditor must already end
-            ' with whatever divides the command from its argument.
-            Edit = Ieditor + Genfile
-            Response = Shell(Edit, 1)
 
-            PrintLine(11, "  Loading of CULTIVAR file completed.")
+            FileOpen(10, Genfile, OpenMode.Input)
+            If EOF(10) Then
+                PrintLine(11, "    File not present")
+                PrintLine(11, "   Closing file 10 " & Genfile)
+                FileClose(10)
+                MsgBoxText = Genfile & " not present"
+                MsgBox(MsgBoxText, MsgBoxStyle.OkOnly + MsgBoxStyle.Information, "Gencalc2")
+                PrintLine(11, "  Attempt to load CULTIVAR file completed.")
+                FileClose(11)
+            Else
+                PrintLine(11, "   Closing file 10 " & Genfile)
+                FileClose(10)
+                ' Ieditor and the file name are joined with no separator, so Ieditor must already end
+                ' with whatever divides the command from its argument.
+                Edit = Ieditor + Genfile
+                Response = Shell(Edit, 1)
+
+                PrintLine(11, "  Loading of CULTIVAR file completed.")
+                FileClose(11)
+            End If
+        Finally
             FileClose(11)
-        End If
+        End Try
 
     End Sub
 

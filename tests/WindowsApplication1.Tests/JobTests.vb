@@ -158,4 +158,18 @@ Public Class JobTests
         Assert.Equal("Y", Batchfilemissing)
     End Sub
 
+    ' An editor that cannot be started: each item fails, and leaves the log free for the next one.
+    <Fact>
+    Public Sub EditorMenusFreeTheLogWhenTheEditorCannotStart()
+        Dim Form As fGencalc = Start()
+        IO.File.WriteAllText("GENCALC2.RSR", "x")
+        IO.File.WriteAllText("Backup.eco", "x")
+        Ieditor = Path.Combine(CurDir(), "NoEditor.exe") & " "
+        For Each Item As MenuItem In {Form.MenuItem5, Form.MenuItem14, Form.MenuItem16, Form.MenuItem29, Form.MenuItem40, Form.MenuItem41}
+            Assert.ThrowsAny(Of Exception)(Sub() Item.PerformClick())
+            FileOpen(11, Genlogfile, OpenMode.Append)
+            FileClose(11)
+        Next
+    End Sub
+
 End Class
