@@ -40,7 +40,7 @@ Partial Friend Class fGencalc
 				FileClose(30)
 				' Ieditor is joined directly to the file name, so it must end with whatever separates
 				' the program from its argument.
-				Edit = Ieditor & "GENCALC2.RSR"
+				Edit = Ieditor & GENCALC2RSR
 				' Shell starts the editor and returns at once without waiting, so the log entry below
 				' is written while the editor may still be open.
 				Response = Shell(Edit, AppWinStyle.NormalFocus)
@@ -73,7 +73,7 @@ Partial Friend Class fGencalc
 			Else
 				PrintLine(11, "   " & "Closing file 30 " & GENCALC2RMN)
 				FileClose(30)
-				Edit = Ieditor & "GENCALC2.RMN"
+				Edit = Ieditor & GENCALC2RMN
 				Response = Shell(Edit, AppWinStyle.NormalFocus)
 				PrintLine(11, "  " & "Loading of MINIMA RESULTS file completed")
 				FileClose(11)

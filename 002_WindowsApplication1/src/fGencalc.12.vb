@@ -286,7 +286,7 @@ Partial Class fGencalc
             Else
                 PrintLine(11, "   Closing file 30 " & GENCALC2RDE)
                 FileClose(30)
-                Edit = Ieditor & "GENCALC2.RDE"
+                Edit = Ieditor & GENCALC2RDE
                 Response = Shell(Edit, AppWinStyle.NormalFocus, False, -1)
                 PrintLine(11, "  Loading of DETAILS RESULTS file completed.")
                 FileClose(11)

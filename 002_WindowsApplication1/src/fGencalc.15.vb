@@ -57,7 +57,7 @@ Partial Friend Class fGencalc
 			If Not (EOF(30)) Then
 				PrintLine(11, "   Closing file 30 Gencalc2.rex")
 				FileClose(30)
-				Edit = Ieditor & "GENCALC2.REX"
+				Edit = Ieditor & GENCALC2REX
 				Response = Shell(Edit, AppWinStyle.NormalFocus)
 				PrintLine(11, "  Loading of GENCALC2.REX file completed")
 				FileClose(11)

@@ -282,7 +282,8 @@ Partial Friend Class fGencalc
                                     MsgBoxText = "The cultivar name in the CUL file is different to that in the experiment/treatment (batch) file! Cul file = " & LTrim(RTrim(Mid$(Cul, 8, 16))) & "  Batch file = " & LTrim(RTrim(Mid$(Cultivar, 1, 16))) & "  If you suspect that the same code has been assigned to two different cultivars, do not continue but exit and eliminate the dual assignment.  Continue?"
                                     Response = MsgBox(MsgBoxText, 4, "Gencalc2")
                                 End If
-                                If Response = MsgBoxResult.No Then
+                                ' With message boxes off nothing is asked, and the run goes on as in Gencheck.
+                                If MsgBxControl = "Y" And Response = MsgBoxResult.No Then
                                     PrintLine(11, "   The cultivar name in the cultivar file is different to ")
                                     PrintLine(11, "   that in the in the batch file! Maybe the same code has ")
                                     PrintLine(11, "   been assigned to two different cultivars!")

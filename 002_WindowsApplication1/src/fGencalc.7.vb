@@ -110,7 +110,7 @@ Partial Friend Class fGencalc
 
                 PrintLine(11, "   Closing file 30 " & GENCALC2RCM)
                 FileClose(30)
-                Edit = Ieditor & "GENCALC2.RCM"
+                Edit = Ieditor & GENCALC2RCM
                 Response = Shell(Edit, 1)
                 PrintLine(11, "  Loading of RESULTS COMPARISON file completed")
                 FileClose(11)
@@ -125,10 +125,10 @@ Partial Friend Class fGencalc
         FileOpen(11, Genlogfile, OpenMode.Append)
         Try
 
-            ' The editor opens without the existence check the other commands make. Because Shell does
-            ' not wait, the read below sees the file as it is when the command runs.
+            ' The editor opens without the existence check the other commands make. Shell waits until
+            ' the editor closes, so the read below sees the file as the user left it.
             Edit = Ieditor & Genfile
-            Response = Shell(Edit, 1)
+            Response = Shell(Edit, 1, True)
 
             PrintLine(11, "  ")
             PrintLine(11, "  Cultivar coefficient file edited")

@@ -158,6 +158,16 @@ Public Class JobTests
         Assert.Equal("Y", Batchfilemissing)
     End Sub
 
+    ' The user raises P1 from 200.0 to 240.0 in the editor and closes it.
+    <Fact>
+    Public Sub EditCultivarRereadsTheFileTheEditorLeaves()
+        Dim Form As fGencalc = Start()
+        IO.File.WriteAllText("edit.sh", "sleep 1; sed -i 's/ 200.0 / 240.0 /' ""$1""")
+        Ieditor = "/bin/sh " & Path.Combine(CurDir(), "edit.sh") & " "
+        Form.MenuItem8.PerformClick()
+        Assert.Contains(". IB0001 240.0 0.300", Gcoeffstr)
+    End Sub
+
     ' An editor that cannot be started: each item fails, and leaves the log free for the next one.
     <Fact>
     Public Sub EditorMenusFreeTheLogWhenTheEditorCannotStart()
