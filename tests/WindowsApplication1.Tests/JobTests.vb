@@ -145,4 +145,41 @@ Public Class JobTests
         Assert.Equal(Folder, CurDir())
     End Sub
 
+    ' The batch file left without its @ line, then emptied, in the editor.
+    <Fact>
+    Public Sub ReinitializeTakesABatchFileWithoutEntries()
+        Dim Form As fGencalc = Start()
+        IO.File.WriteAllLines("SAMPLE.MZB", IO.File.ReadAllLines("SAMPLE.MZB").Where(Function(L) Left(L, 1) <> "@"))
+        Form.MenuItem86.PerformClick()
+        Assert.Equal(0, Xfilenum)
+        Assert.Equal("0", Form.tbxRuns.Text)
+        IO.File.WriteAllText("SAMPLE.MZB", "")
+        Form.MenuItem86.PerformClick()
+        Assert.Equal("Y", Batchfilemissing)
+    End Sub
+
+    ' The user raises P1 from 200.0 to 240.0 in the editor and closes it.
+    <Fact>
+    Public Sub EditCultivarRereadsTheFileTheEditorLeaves()
+        Dim Form As fGencalc = Start()
+        IO.File.WriteAllText("edit.sh", "sleep 1; sed -i 's/ 200.0 / 240.0 /' ""$1""")
+        Ieditor = "/bin/sh " & Path.Combine(CurDir(), "edit.sh") & " "
+        Form.MenuItem8.PerformClick()
+        Assert.Contains(". IB0001 240.0 0.300", Gcoeffstr)
+    End Sub
+
+    ' An editor that cannot be started: each item fails, and leaves the log free for the next one.
+    <Fact>
+    Public Sub EditorMenusFreeTheLogWhenTheEditorCannotStart()
+        Dim Form As fGencalc = Start()
+        IO.File.WriteAllText("GENCALC2.RSR", "x")
+        IO.File.WriteAllText("Backup.eco", "x")
+        Ieditor = Path.Combine(CurDir(), "NoEditor.exe") & " "
+        For Each Item As MenuItem In {Form.MenuItem5, Form.MenuItem14, Form.MenuItem16, Form.MenuItem29, Form.MenuItem40, Form.MenuItem41}
+            Assert.ThrowsAny(Of Exception)(Sub() Item.PerformClick())
+            FileOpen(11, Genlogfile, OpenMode.Append)
+            FileClose(11)
+        Next
+    End Sub
+
 End Class
