@@ -380,7 +380,6 @@ restart:
 
             For k = 0 To n - 1 Step 1
                 tmp = " " & Value2(k).ToString("000") & "  " & cultureTrtn(k).ToString("000") & "   " & Value(k).ToString("000") & "   " & temp3(k) & temp(k)
-                tmp = Regex.Replace(tmp, arrayLine(k).ToString("0000") & "(?=\d\d\d)", "    ")
                 ' Removes the planting year, and the year after it, wherever either is followed by
                 ' three digits. This turns each YYYYDDD date into four spaces plus DDD, even when
                 ' harvest falls in the next year. A date two years later keeps its year.

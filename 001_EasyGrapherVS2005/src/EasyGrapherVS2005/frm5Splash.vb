@@ -721,11 +721,10 @@ Friend Class frm5Splash
 
                 newFileWriter.WriteLine(WholeLine)
             Next TotalDas
-            newFileWriter.Close()
-            newFileWriter.Dispose()
         Finally
             oldFileReader.Close()
             newFileWriter.Close()
+            newFileWriter.Dispose()
         End Try
     End Sub
     ''' <summary>
@@ -878,11 +877,10 @@ Friend Class frm5Splash
                 Loop
                 newFileWriter.WriteLine(totlines)
             Next
-            newFileWriter.Close()
-            newFileWriter.Dispose()
         Finally
             oldFileReader.Close()
             newFileWriter.Close()
+            newFileWriter.Dispose()
         End Try
     End Sub
 
