@@ -23,7 +23,7 @@ Public Class WindowTests
         Dim file As String = Data("PlantGro.OUT")
         Dim seen As New List(Of String)
         UiThread.Run(Sub()
-                         Dim afterSelectAllRun, afterSelectAll As Integer()
+                         Dim afterSelectAllRun As Integer() = Nothing, afterSelectAll As Integer() = Nothing
                          PickFile(file, Sub(sel)
                                             Answering(seen, Sub()
                                                                 sel.btnReset.PerformClick()

@@ -38,9 +38,7 @@ Module modStatistics
         Dim d_1 As Double
         Dim d_1prime As Double
         Dim E As Double
-        Dim d_1num As Double
         Dim d_1denom_a As Double
-        Dim d_1denom_b As Double
         Dim SS_error As Double = 0
         Dim SS_pot_error As Double = 0
         Dim devA As Double = 0

@@ -8,7 +8,6 @@ Public Class frm8Select
     Private Sub btnGraph_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles btnGraph.Click
         Dim k As Excel.Worksheet
         Dim sim_ws As Excel.Worksheet
-        Dim q As String
         Dim r As Excel.Range
 
         Timer1.Enabled = False
@@ -295,7 +294,7 @@ Public Class frm8Select
     End Sub
 
     Private Sub btnReset_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles btnReset.Click
-        Dim i, num_run, num_val, num_treatment As Integer
+        Dim i As Integer
         For i = 0 To chkRUNbox.Items.Count - 1
             chkRUNbox.SetItemChecked(i, False)
         Next
@@ -312,7 +311,7 @@ Public Class frm8Select
 
     Private Sub btnSelectAll_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles btnSelectAll.Click
 
-        Dim i, num_run, num_val As Integer
+        Dim i As Integer
         For i = 0 To chkRUNbox.Items.Count - 1
             chkRUNbox.SetItemChecked(i, True)
         Next
@@ -343,7 +342,6 @@ Public Class frm8Select
     End Sub
 
     Private Sub frm8Select_Load(ByVal sender As Object, ByVal e As System.EventArgs) Handles MyBase.Load
-        Dim row, i, i2 As Integer
 
         ' In evaluation mode the run list and X-axis box are hidden. The two value lists are shown
         ' side by side, simulated on the left and measured on the right.

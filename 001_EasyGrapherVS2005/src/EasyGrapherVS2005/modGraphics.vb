@@ -52,7 +52,6 @@ Module modGraphics
     Sub Plot_CorrelatedDataOn(ByRef objDestinationWorkSheet As Worksheet)
 
         Dim objExcelChartObject As ChartObject
-        Dim objChart As Chart
         Dim objExcelSeries As Series
         Dim objExcelSeriesCollection As SeriesCollection
         Dim objExcelAxis As Axis
@@ -70,7 +69,6 @@ Module modGraphics
         Dim csx_end As String
         Dim csy_end As String
         Dim strNumber As String
-        Dim red As Integer
         Dim series_counter As Integer = 0
         Dim row_index As Integer
         Dim column_counter As Integer
@@ -80,8 +78,6 @@ Module modGraphics
         Dim objChartTitle As ChartTitle
 
         Dim series_length As Integer = 8
-
-        Dim run_name As String
 
         Dim objPreviousWorkSheet As Worksheet = g_Correlated_hash("compworksheet")
         Dim objPageSetup As PageSetup
@@ -117,11 +113,9 @@ Module modGraphics
         Dim chkRUNbox As CheckedListBox
         chkRUNbox = frm8Select.getCheckBox()
 
-        Dim oldVarWidth As Integer
         Dim xpos As Integer = 0
         Dim ypos As Integer = 0
 
-        Dim uninversecdehash As Collection
         Dim objXYGraphDataWorkSheet As Worksheet
         objXYGraphDataWorkSheet = g_objExcel.Worksheets("XY-Graph-Data")
         Dim strConvert As String
@@ -860,7 +854,6 @@ L0:
 
         ' This copies every chart sheet, from the last to the first, onto the destination sheet.
         ' Each copy is shrunk to about 42% width and 60% height and laid out three per row.
-        Dim first_sheet_width, incorrect_height As Integer
         Dim objCurrentChart As Excel.Chart
         Dim objCurrentSeries As Excel.Series
         Dim objSeriesCollection As Excel.SeriesCollection
@@ -902,7 +895,6 @@ L0:
             Dim objChart As Chart
             objExcelChartObject = objDestinationWorkSheet.ChartObjects(chartprevious)
             objChart = objExcelChartObject.Chart
-            Dim objChartTitle As ChartTitle
             objSeriesCollection = objChart.SeriesCollection
             Dim counts As Integer = objSeriesCollection.Count
 
