@@ -1,21 +1,21 @@
 Namespace EasyGrapherVS2005
 Module modStatistics
     Public Sub PlaceStatsOn(ByRef objDestinationWorkSheet As Excel.Worksheet)
-        Dim timestart As Integer
+        Dim row As Integer
         Dim calc_stat_xcol As Integer = 2
         ' Calculate Statistics
         Dim i As Integer
-        Dim new_col As Integer
+        Dim stats_row As Integer
         Try
-            ' The name says column, but this is a row number: two below the used range. The
+            ' The first statistics row: two below the used range. The
             ' variable's header goes one row above it and the statistics from it down. With 10
             ' used rows, the header is on row 11, RMSE on row 12 and N on row 18. If the used
             ' range can't be read, nothing is written.
-            new_col = CType(objDestinationWorkSheet, Excel._Worksheet).UsedRange.Rows.Count + 2
+            stats_row = objDestinationWorkSheet.UsedRange.Rows.Count + 2
         Catch ex As Exception
             Exit Sub
         End Try
-        Dim rngToHoldChart As Excel.Range
+        Dim rngVarHeader As Excel.Range
         g_Statistics_hash = New Hashtable
         ' The same hash also holds the keys "compworksheet" and "order_list", which are not
         ' variables, so they are skipped below.
@@ -29,15 +29,10 @@ Module modStatistics
             Else
                 Dim row_hash As New Hashtable
                 Dim dataX, dataY As New List(Of Double)
-                Dim Run_index As Integer = 1
-
-                Dim name_linked_list As CheckedListBox
-                name_linked_list = frm8Select.chkRUNbox
-                Dim ref_radios As CheckedListBox = frm8Select.getCheckBox
 
                 ' On the XY graph data sheet, only checked runs are used. A run whose lists can't
                 ' be read gets unchecked here, and the loop goes on over a copy of the checked runs.
-                If CType(objDestinationWorkSheet, Excel._Worksheet).Name = "XY-Graph-Data" Then
+                If objDestinationWorkSheet.Name = "XY-Graph-Data" Then
                     For Each orig_run_name As String In New ArrayList(frm8Select.chkRUNbox.CheckedItems)
                         orig_run_name = g_inv_run_to_label(orig_run_name).ToString
 
@@ -136,8 +131,8 @@ Module modStatistics
                 Dim RMSE As Double = Math.Sqrt(sum_obs_sim_sqs / Num_Val)
                 row_hash("RMSE") = RMSE
 
-                Dim nash As Double = 1 - (sum_obs_sim_sqs / SSB)
-                row_hash("D") = nash
+                Dim d_index As Double = 1 - (sum_obs_sim_sqs / SSB)
+                row_hash("D") = d_index
                 ' C is the mean absolute error relative to the measured mean.
                 Dim cort As Double = sumAE / avgX
 
@@ -147,61 +142,61 @@ Module modStatistics
                 dataX = Nothing
                 dataY = Nothing
 
-                timestart = new_col
+                row = stats_row
                 ' The variable name heads the block, centred across the label column and the value
                 ' column.
-                CType(objDestinationWorkSheet, Excel._Worksheet).Range(ToAlpha(calc_stat_xcol + 1) & CType(timestart - 1, String)).Value = var_name_str
-                rngToHoldChart = CType(objDestinationWorkSheet, Excel._Worksheet).Range(ToAlpha(calc_stat_xcol) & CType(timestart - 1, String) & ":" & ToAlpha(calc_stat_xcol + 1) & CType(timestart - 1, String))
-                With rngToHoldChart
+                objDestinationWorkSheet.Range(ToAlpha(calc_stat_xcol + 1) & (row - 1)).Value = var_name_str
+                rngVarHeader = objDestinationWorkSheet.Range(ToAlpha(calc_stat_xcol) & (row - 1) & ":" & ToAlpha(calc_stat_xcol + 1) & (row - 1))
+                With rngVarHeader
                     .HorizontalAlignment = Excel.XlHAlign.xlHAlignCenter
                     .MergeCells = True
                 End With
-                CType(objDestinationWorkSheet, Excel._Worksheet).Range(ToAlpha(calc_stat_xcol) & CType(timestart, String)).Value = "RMSE="
-                CType(objDestinationWorkSheet, Excel._Worksheet).Range(ToAlpha(calc_stat_xcol + 1) & CType(timestart, String)).Value = RMSE
+                objDestinationWorkSheet.Range(ToAlpha(calc_stat_xcol) & row).Value = "RMSE="
+                objDestinationWorkSheet.Range(ToAlpha(calc_stat_xcol + 1) & row).Value = RMSE
 
-                timestart = timestart + 1
-                CType(objDestinationWorkSheet, Excel._Worksheet).Range(ToAlpha(calc_stat_xcol) & CType(timestart, String)).Value = "MAE ="
-                CType(objDestinationWorkSheet, Excel._Worksheet).Range(ToAlpha(calc_stat_xcol + 1) & CType(timestart, String)).Value = sumAE
+                row = row + 1
+                objDestinationWorkSheet.Range(ToAlpha(calc_stat_xcol) & row).Value = "MAE ="
+                objDestinationWorkSheet.Range(ToAlpha(calc_stat_xcol + 1) & row).Value = sumAE
 
-                timestart = timestart + 1
-                CType(objDestinationWorkSheet, Excel._Worksheet).Range(ToAlpha(calc_stat_xcol) & CType(timestart, String)).Value = "E ="
-                CType(objDestinationWorkSheet, Excel._Worksheet).Range(ToAlpha(calc_stat_xcol + 1) & CType(timestart, String)).Value = avg_err
+                row = row + 1
+                objDestinationWorkSheet.Range(ToAlpha(calc_stat_xcol) & row).Value = "E ="
+                objDestinationWorkSheet.Range(ToAlpha(calc_stat_xcol + 1) & row).Value = avg_err
 
-                timestart = timestart + 1
-                CType(objDestinationWorkSheet, Excel._Worksheet).Range(ToAlpha(calc_stat_xcol) & CType(timestart, String)).Value = "EF ="
-                CType(objDestinationWorkSheet, Excel._Worksheet).Range(ToAlpha(calc_stat_xcol + 1) & CType(timestart, String)).Value = eff
+                row = row + 1
+                objDestinationWorkSheet.Range(ToAlpha(calc_stat_xcol) & row).Value = "EF ="
+                objDestinationWorkSheet.Range(ToAlpha(calc_stat_xcol + 1) & row).Value = eff
 
-                timestart = timestart + 1
-                CType(objDestinationWorkSheet, Excel._Worksheet).Range(ToAlpha(calc_stat_xcol) & CType(timestart, String)).Value = "EF1 ="
-                CType(objDestinationWorkSheet, Excel._Worksheet).Range(ToAlpha(calc_stat_xcol + 1) & CType(timestart, String)).Value = eff1
+                row = row + 1
+                objDestinationWorkSheet.Range(ToAlpha(calc_stat_xcol) & row).Value = "EF1 ="
+                objDestinationWorkSheet.Range(ToAlpha(calc_stat_xcol + 1) & row).Value = eff1
 
-                timestart = timestart + 1
-                CType(objDestinationWorkSheet, Excel._Worksheet).Range(ToAlpha(calc_stat_xcol) & CType(timestart, String)).Value = "C ="
-                CType(objDestinationWorkSheet, Excel._Worksheet).Range(ToAlpha(calc_stat_xcol + 1) & CType(timestart, String)).Value = cort
+                row = row + 1
+                objDestinationWorkSheet.Range(ToAlpha(calc_stat_xcol) & row).Value = "C ="
+                objDestinationWorkSheet.Range(ToAlpha(calc_stat_xcol + 1) & row).Value = cort
 
-                timestart = timestart + 1
-                CType(objDestinationWorkSheet, Excel._Worksheet).Range(ToAlpha(calc_stat_xcol) & CType(timestart, String)).Value = "D ="
-                CType(objDestinationWorkSheet, Excel._Worksheet).Range(ToAlpha(calc_stat_xcol + 1) & CType(timestart, String)).Value = nash
+                row = row + 1
+                objDestinationWorkSheet.Range(ToAlpha(calc_stat_xcol) & row).Value = "D ="
+                objDestinationWorkSheet.Range(ToAlpha(calc_stat_xcol + 1) & row).Value = d_index
 
-                timestart = timestart + 1
-                CType(objDestinationWorkSheet, Excel._Worksheet).Range(ToAlpha(calc_stat_xcol) & CType(timestart, String)).Value = "N ="
-                CType(objDestinationWorkSheet, Excel._Worksheet).Range(ToAlpha(calc_stat_xcol + 1) & CType(timestart, String)).Value = Num_Val
+                row = row + 1
+                objDestinationWorkSheet.Range(ToAlpha(calc_stat_xcol) & row).Value = "N ="
+                objDestinationWorkSheet.Range(ToAlpha(calc_stat_xcol + 1) & row).Value = Num_Val
 
-                CType(objDestinationWorkSheet, Excel._Worksheet).Range(ToAlpha(calc_stat_xcol) & CType(new_col, String) & ":" & ToAlpha(calc_stat_xcol) & CType(timestart, String)).HorizontalAlignment = Excel.XlHAlign.xlHAlignRight
+                objDestinationWorkSheet.Range(ToAlpha(calc_stat_xcol) & stats_row & ":" & ToAlpha(calc_stat_xcol) & row).HorizontalAlignment = Excel.XlHAlign.xlHAlignRight
                 ' This format changes only the display, and the cells keep full precision.
-                CType(objDestinationWorkSheet, Excel._Worksheet).Range(ToAlpha(calc_stat_xcol + 1) & CType(new_col, String) & ":" & ToAlpha(calc_stat_xcol + 1) & CType(timestart, String)).NumberFormat = "0.00"
+                objDestinationWorkSheet.Range(ToAlpha(calc_stat_xcol + 1) & stats_row & ":" & ToAlpha(calc_stat_xcol + 1) & row).NumberFormat = "0.00"
 
                 ' Blocks sit side by side on the same rows, five columns apart, for example B:C,
                 ' G:H, L:M.
                 calc_stat_xcol = calc_stat_xcol + 5
             End If
         Next
-        rngToHoldChart = Nothing
+        rngVarHeader = Nothing
         'format then
         g_objExcel.DisplayAlerts = False
-        ' The range runs from B3 to the column after the last block, down to row new_col only.
+        ' The range runs from B3 to the column after the last block, down to row stats_row only.
         ' Alerts are off, so the replace shows no prompt, and they are restored after.
-        CType(objDestinationWorkSheet, Excel._Worksheet).Range("B3:" & ToAlpha(calc_stat_xcol) & "" & new_col.ToString).Replace(What:="-99", Replacement:="", LookAt:=Excel.XlLookAt.xlWhole, SearchOrder:=Excel.XlSearchOrder.xlByRows)
+        objDestinationWorkSheet.Range("B3:" & ToAlpha(calc_stat_xcol) & stats_row.ToString).Replace(What:="-99", Replacement:="", LookAt:=Excel.XlLookAt.xlWhole, SearchOrder:=Excel.XlSearchOrder.xlByRows)
         g_objExcel.DisplayAlerts = True
     End Sub
 
