@@ -54,7 +54,6 @@ Module modGraphics
         Dim objExcelChartObject As ChartObject
         Dim objExcelSeries As Series
         Dim objExcelSeriesCollection As SeriesCollection
-        Dim objExcelAxis As Axis
         Dim objVerticalAxis As Axis
         Dim objHorizontalAxis As Axis
 
@@ -270,11 +269,11 @@ Module modGraphics
             ' axis maximum. It must also run before the chart is moved onto the sheet, while it is
             ' still the active chart, since a legend entry is deleted through ActiveChart. The
             ' legend is hidden only afterwards because that deletion needs it.
-            Plot_OneToOne(ChartObj, 1)
+            Plot_OneToOne(ChartObj, XlBorderWeight.xlHairline)
             ChartObj.HasLegend = False
-            objExcelAxis = ChartObj.Axes(XlAxisType.xlValue)
+            objVerticalAxis = ChartObj.Axes(XlAxisType.xlValue)
 
-            With objExcelAxis
+            With objVerticalAxis
 
                 .TickLabels.Font.Size = 8
                 .HasTitle = True
@@ -297,8 +296,8 @@ Module modGraphics
                 End With
 
             End With
-            objVerticalAxis = ChartObj.Axes(XlAxisType.xlCategory)
-            With objVerticalAxis
+            objHorizontalAxis = ChartObj.Axes(XlAxisType.xlCategory)
+            With objHorizontalAxis
 
                 .TickLabels.Font.Size = 8
                 .HasTitle = True
@@ -329,7 +328,7 @@ Module modGraphics
             With ChartObj.PlotArea
                 .Top = 1
                 .Width = ChartObj.ChartArea.Width
-                .Interior.ColorIndex = -4142
+                .Interior.ColorIndex = XlColorIndex.xlColorIndexNone
             End With
 
             With ChartObj.ChartArea
@@ -509,7 +508,7 @@ Module modGraphics
                 End With
 
                 With .Interior
-                    .ColorIndex = -4142
+                    .ColorIndex = XlColorIndex.xlColorIndexNone
                 End With
 
             End With
@@ -765,48 +764,48 @@ Module modGraphics
         objcurrentseries = objSeriesCollection.NewSeries
 
 
-        Dim YearLabel As String = MakeLabel("DAS")
-        If x_var.Equals(YearLabel) Then
+        Dim DasLabel As String = MakeLabel("DAS")
+        If x_var.Equals(DasLabel) Then
 
             ' Only the DAS path sets this handler. Any later error jumps to L0, which deletes the
             ' series added above and returns. On the other path, errors reach the caller.
             On Error GoTo L0
 
             Dim x_save As Range
-            Dim coords_si As String
+            Dim start_das As String
             Dim date_list As List(Of String)
             date_list = g_Empirical_hash(header)(run_name)("date_list")
 
             Dim DAS_list(date_list.Count) As Double
-            Dim jan1 As String
+            Dim start_date As String
             Dim date_test As String
             Dim decadeYear As String
-            Dim currentmonth As String
-            Dim currentday As String
-            Dim add As String
-            ' With YEAR "1995" and DAY OF YEAR "120", jan1 is "1995120", currentmonth is "95" and
-            ' currentday is "120". This needs a four-digit year and a three-digit day.
-            jan1 = g_Simulation_hash("YEAR")(run_name)("value_list")(0) & g_Simulation_hash("DAY OF YEAR")(run_name)("value_list")(0)
-            coords_si = g_Simulation_hash(YearLabel)(run_name)("value_list")(0)
-            currentmonth = jan1.Substring(2, 2)
-            currentday = jan1.Substring(4, 3)
+            Dim start_yy As String
+            Dim start_doy As String
+            Dim measured_doy As String
+            ' With YEAR "1995" and DAY OF YEAR "120", start_date is "1995120", start_yy is "95" and
+            ' start_doy is "120". This needs a four-digit year and a three-digit day.
+            start_date = g_Simulation_hash("YEAR")(run_name)("value_list")(0) & g_Simulation_hash("DAY OF YEAR")(run_name)("value_list")(0)
+            start_das = g_Simulation_hash(DasLabel)(run_name)("value_list")(0)
+            start_yy = start_date.Substring(2, 2)
+            start_doy = start_date.Substring(4, 3)
             'For Measured and Predicted
             For j As Integer = 0 To date_list.Count - 1
                 date_test = date_list(j).Substring(0, 2)
                 ' "95130" gives "95" and "130"; "5130" gives "05" and "130".
                 If date_list(j).Length = 4 Then
                     decadeYear = "0" & date_list(j).Substring(0, 1)
-                    add = date_list(j).Substring(1, 3)
+                    measured_doy = date_list(j).Substring(1, 3)
 
                 Else
                     decadeYear = date_list(j).Substring(0, 2)
-                    add = date_list(j).Substring(2, 3)
+                    measured_doy = date_list(j).Substring(2, 3)
                 End If
 
 
                 ' Dates are read as YYDDD, or as YDDD when the leading zero of the year was
                 ' dropped.
-                DAS_list(j) = ((Val(decadeYear) - Val(currentmonth)) Mod 100) * 365 + (Val(add) - Val(currentday)) + Val(coords_si)
+                DAS_list(j) = ((Val(decadeYear) - Val(start_yy)) Mod 100) * 365 + (Val(measured_doy) - Val(start_doy)) + Val(start_das)
 
             Next
             objcurrentseries.XValues = DAS_list
@@ -858,7 +857,7 @@ L0:
         Dim objCurrentSeries As Excel.Series
         Dim objSeriesCollection As Excel.SeriesCollection
         Dim objVerticalAxis As Excel.Axis, objHorizontalAxis As Excel.Axis
-        Dim chartprevious, chartsecond As Integer
+        Dim ChartObjectCount, ShapeCount As Integer
         Dim objRange As Range
 
         'This function copies the charts onto a single sheet and arranges the charts
@@ -879,21 +878,21 @@ L0:
             objCurrentChart.ChartArea.Copy()
             objDestinationWorkSheet.Paste()
 
-            chartsecond = objDestinationWorkSheet.Shapes.Count
-            objDestinationWorkSheet.Shapes.Item(chartsecond).ScaleWidth(0.4186, Microsoft.Office.Core.MsoTriState.msoFalse, Microsoft.Office.Core.MsoScaleFrom.msoScaleFromBottomRight)
-            objDestinationWorkSheet.Shapes.Item(chartsecond).ScaleHeight(0.6048, Microsoft.Office.Core.MsoTriState.msoFalse, Microsoft.Office.Core.MsoScaleFrom.msoScaleFromBottomRight)
+            ShapeCount = objDestinationWorkSheet.Shapes.Count
+            objDestinationWorkSheet.Shapes.Item(ShapeCount).ScaleWidth(0.4186, Microsoft.Office.Core.MsoTriState.msoFalse, Microsoft.Office.Core.MsoScaleFrom.msoScaleFromBottomRight)
+            objDestinationWorkSheet.Shapes.Item(ShapeCount).ScaleHeight(0.6048, Microsoft.Office.Core.MsoTriState.msoFalse, Microsoft.Office.Core.MsoScaleFrom.msoScaleFromBottomRight)
             ' columnwidth and banner stay 1 and 0, so Top is 1 + row × (height + 6), with row (n -
             ' 1) \ 3 and column (n - 1) Mod 3; the fourth copy starts the second row. The
             ' destination must start with no shapes.
-            objDestinationWorkSheet.Shapes.Item(chartsecond).Top = columnwidth - banner + ((chartsecond - 1) \ 3) * (objDestinationWorkSheet.Shapes.Item(chartsecond).Height + 6)
-            objDestinationWorkSheet.Shapes.Item(chartsecond).Left = 1 + (((chartsecond - 1) Mod 3) * (objDestinationWorkSheet.Shapes.Item(chartsecond).Width + 6))
+            objDestinationWorkSheet.Shapes.Item(ShapeCount).Top = columnwidth - banner + ((ShapeCount - 1) \ 3) * (objDestinationWorkSheet.Shapes.Item(ShapeCount).Height + 6)
+            objDestinationWorkSheet.Shapes.Item(ShapeCount).Left = 1 + (((ShapeCount - 1) Mod 3) * (objDestinationWorkSheet.Shapes.Item(ShapeCount).Width + 6))
             chartcounter += 1
 
-            chartprevious = objDestinationWorkSheet.ChartObjects.Count
+            ChartObjectCount = objDestinationWorkSheet.ChartObjects.Count
             Dim objExcelChartObject As ChartObject
 
             Dim objChart As Chart
-            objExcelChartObject = objDestinationWorkSheet.ChartObjects(chartprevious)
+            objExcelChartObject = objDestinationWorkSheet.ChartObjects(ChartObjectCount)
             objChart = objExcelChartObject.Chart
             objSeriesCollection = objChart.SeriesCollection
             Dim counts As Integer = objSeriesCollection.Count
@@ -973,7 +972,7 @@ L0:
                 End With
 
                 With .PlotArea
-                    .Interior.ColorIndex = -4142
+                    .Interior.ColorIndex = XlColorIndex.xlColorIndexNone
                     .Border.ColorIndex = 15
                     .Top = 1
                     If CInt(g_objExcel.Version) > 11 Then
@@ -1146,7 +1145,7 @@ L0:
                 End With
 
                 With .Interior
-                    .ColorIndex = -4142
+                    .ColorIndex = XlColorIndex.xlColorIndexNone
                 End With
 
             End With
