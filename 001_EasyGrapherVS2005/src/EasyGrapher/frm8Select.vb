@@ -446,7 +446,7 @@ Public Class frm8Select
     ''' <summary>
     ''' Checks every run and leaves the variable lists as they are.
     ''' </summary>
-    Private Sub Button1_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles btnSelectAllRun.Click
+    Private Sub btnSelectAllRun_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles btnSelectAllRun.Click
 
         Dim index As Integer
 

@@ -6,9 +6,9 @@ Public Class frm8Select
     End Function
 
     Private Sub btnGraph_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles btnGraph.Click
-        Dim k As Excel.Worksheet
+        Dim xyGraphSheet As Excel.Worksheet
         Dim sim_ws As Excel.Worksheet
-        Dim r As Excel.Range
+        Dim statsRange As Excel.Range
 
         Timer1.Enabled = False
 
@@ -120,9 +120,9 @@ Public Class frm8Select
             ' This shades the same block the loop writes. With 3 items the last column is 3 * 2 +
             ' 4 = 10. It counts chkVALUEbox2, so it matches the loop only when both lists have the
             ' same length.
-            r = sim_ws.Range("E" & num_Rows + 10, ToAlpha(chkVALUEbox2.Items.Count * 2 + 4) & num_Rows + 13)
-            r.Borders.Weight = Excel.XlBorderWeight.xlThin
-            r.Interior.Color = RGB(255, 255, 150)
+            statsRange = sim_ws.Range("E" & num_Rows + 10, ToAlpha(chkVALUEbox2.Items.Count * 2 + 4) & num_Rows + 13)
+            statsRange.Borders.Weight = Excel.XlBorderWeight.xlThin
+            statsRange.Interior.Color = RGB(255, 255, 150)
 
         End If
 
@@ -133,10 +133,10 @@ Public Class frm8Select
                 'This graph is plotted from "XY-Worksheet" and "Measured" data.
                 If DirectCast(g_Correlated_hash.Item("order_list"), List(Of String)).Count > 0 And _
                 (Not frm5Splash.txtDotOut_FileName.ToUpper.Contains("SOILNI") Or frm5Splash.txtDotOut_FileName.ToUpper.Contains("MAIZE")) Then
-                    k = g_objWorkBook.Sheets.Add
-                    k.Name = "XY-Graph"
+                    xyGraphSheet = g_objWorkBook.Sheets.Add
+                    xyGraphSheet.Name = "XY-Graph"
 
-                    Call Plot_CorrelatedDataOn(k)
+                    Call Plot_CorrelatedDataOn(xyGraphSheet)
                 End If
 
             End If
@@ -146,16 +146,16 @@ Public Class frm8Select
 
         If (chkVALUEbox.CheckedIndices.Count > 0 And chkRUNbox.CheckedIndices.Count > 0) Then
 
-            Dim j As Excel.Worksheet
+            Dim graphSheet As Excel.Worksheet
 
-            j = g_objWorkBook.Sheets.Add
+            graphSheet = g_objWorkBook.Sheets.Add
             If Not frm5Splash.EVALUATE Then
-                j.Name = "Time-Graph"
+                graphSheet.Name = "Time-Graph"
             Else
-                j.Name = "XY-Graph"
+                graphSheet.Name = "XY-Graph"
             End If
 
-            Call Chart_Copy(j)
+            Call Chart_Copy(graphSheet)
         End If
 
         If frm5Splash.EVALUATE Then
@@ -165,18 +165,18 @@ Public Class frm8Select
 
             Dim sheet As Excel.Worksheet = g_objWorkBook.Worksheets("XY-Graph")
             Dim i As Integer
-            Dim i4 As Integer 'CharTimeGraph
+            Dim rmse_array_position As Integer
             i = 1
 
             ' i counts charts separately from key. The i-th chart on the sheet gets the statistics
             ' of the i-th checked variable.
             For Each key As Integer In variable
 
-                i4 = (key + 1) * 2
+                rmse_array_position = (key + 1) * 2
                 Dim chartO As Excel.ChartObject = sheet.ChartObjects(i)
 
                 ' A single space in rmse_Hash means no statistics, so the chart title is removed.
-                If rmse_Hash(i4).ToString <> " " Then
+                If rmse_Hash(rmse_array_position).ToString <> " " Then
                     With chartO.Chart.ChartTitle
                         .HorizontalAlignment = Excel.XlHAlign.xlHAlignLeft
                         .VerticalAlignment = Excel.XlVAlign.xlVAlignBottom
@@ -184,10 +184,10 @@ Public Class frm8Select
                         .Left = chartO.Chart.ChartArea.Left + 80
                         .Top = chartO.Chart.ChartArea.Height / 12
                         .Font.Bold = False
-                        .Text = "RMSE =" & rmse_Hash(i4).ToString & _
-                        vbLf & "E =" & e_Hash(i4).ToString & _
-                        vbLf & "EF =" & ef_Hash(i4).ToString & _
-                        vbLf & "D =" & d_hash(i4).ToString
+                        .Text = "RMSE =" & rmse_Hash(rmse_array_position).ToString & _
+                        vbLf & "E =" & e_Hash(rmse_array_position).ToString & _
+                        vbLf & "EF =" & ef_Hash(rmse_array_position).ToString & _
+                        vbLf & "D =" & d_hash(rmse_array_position).ToString
                     End With
                 Else
                     chartO.Chart.HasTitle = False
@@ -199,15 +199,15 @@ Public Class frm8Select
 
         'Create a note
 
-        Dim m As Excel.Worksheet
+        Dim noteSheet As Excel.Worksheet
         ' Sheets.Add makes the new sheet active, so the Range and ActiveCell writes below land on
         ' the Note sheet.
-        m = CType(g_objExcel.ActiveWorkbook.Sheets.Add(After:= _
+        noteSheet = CType(g_objExcel.ActiveWorkbook.Sheets.Add(After:= _
         g_objExcel.Worksheets(g_objExcel.Worksheets.Count)),  _
         Excel.Worksheet)
-        m.Name = "Note"
-        m.PageSetup.Orientation = Excel.XlPageOrientation.xlLandscape
-        m.PageSetup.Zoom = 90
+        noteSheet.Name = "Note"
+        noteSheet.PageSetup.Orientation = Excel.XlPageOrientation.xlLandscape
+        noteSheet.PageSetup.Zoom = 90
         g_objExcel.Range("A1").Select()
         g_objExcel.ActiveCell.FormulaR1C1 = "EasyGrapher output notes:  " & Now.ToShortDateString
         g_objExcel.Range("A3").Select()
@@ -395,7 +395,7 @@ Public Class frm8Select
     ''' <summary>
     ''' This checks every run and leaves the value lists unchanged.
     ''' </summary>
-    Private Sub Button1_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles btnSelectAllRun.Click
+    Private Sub btnSelectAllRun_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles btnSelectAllRun.Click
         Dim i As Integer
         For i = 0 To chkRUNbox.Items.Count - 1
             chkRUNbox.SetItemChecked(i, True)
