@@ -87,8 +87,8 @@ Friend Class frm5Splash
         Dim graphDirectory As String = Application.StartupPath & "\"
         Dim currentDirectory As String = Directory.GetCurrentDirectory()
         Dim DSSATroot As String = Directory.GetDirectoryRoot(currentDirectory)
-        Dim summaryxls As String
-        Dim evaluatexls As String
+        Dim summaryNewFile As String
+        Dim evaluateNewFile As String
 
         'Find your CDE file
         If Not regraphEnabled Or Not File.Exists(txtDotOut_FileName) Or txtDotOut_FileName = "" Then
@@ -214,17 +214,17 @@ Friend Class frm5Splash
                         ' The last four characters, the extension, are swapped for _new.OUT, so
                         ' Summary.OUT becomes Summary_new.OUT beside the original. The converted
                         ' copy is what gets graphed, and deleteString records it for removal.
-                        summaryxls = ofdDataSelect.FileName.Substring(0, ofdDataSelect.FileName.Length - 4) & "_new.OUT"
-                        formatSummaryFile(ofdDataSelect.FileName, summaryxls)
-                        txtDotOut_FileName = summaryxls
-                        deleteString = summaryxls
+                        summaryNewFile = ofdDataSelect.FileName.Substring(0, ofdDataSelect.FileName.Length - 4) & "_new.OUT"
+                        formatSummaryFile(ofdDataSelect.FileName, summaryNewFile)
+                        txtDotOut_FileName = summaryNewFile
+                        deleteString = summaryNewFile
                         SUMMARY = True
                         'elseif statement write the EVALUATE command meaningful. Otherwise usr will not know what does it means.
                     ElseIf (UCase(ofdDataSelect.FileName).Contains("EVALUATE") Or UCase(ofdDataSelect.FileName).Contains(".OEV")) And Not UCase(ofdDataSelect.FileName).Contains("_NEW.OUT") Then
-                        evaluatexls = ofdDataSelect.FileName.Substring(0, ofdDataSelect.FileName.Length - 4) & "_new.OUT"
-                        formatEvaluateFile(ofdDataSelect.FileName, evaluatexls)
-                        txtDotOut_FileName = evaluatexls
-                        deleteString2 = evaluatexls
+                        evaluateNewFile = ofdDataSelect.FileName.Substring(0, ofdDataSelect.FileName.Length - 4) & "_new.OUT"
+                        formatEvaluateFile(ofdDataSelect.FileName, evaluateNewFile)
+                        txtDotOut_FileName = evaluateNewFile
+                        deleteString2 = evaluateNewFile
                         EVALUATE = True
                     Else
                         txtDotOut_FileName = ""
@@ -558,14 +558,13 @@ Friend Class frm5Splash
     End Sub
 
     ''' <summary>
-    ''' Copies a summary output into newFile under a single *RUN 1 header. YEAR, MAT, Runnum and DAP
+    ''' Copies a summary output into newFile under a single *RUN 1 header. YEAR, MAT, SDATDay and DAP
     ''' columns are built from the HDAT, SDAT and PDAT fields, and treatment names are joined with
     ''' underscores. -99 becomes 0, and the columns between column 30 and SDAT are removed.
     ''' </summary>
     Public Sub formatSummaryFile(ByVal oldFile As String, ByVal newFile As String)
         Dim ExpNo As String = ""
         Dim HDATLoc As Integer = 0
-        Dim TotalDas As Integer = 0
         Dim TNAMLoc As Integer = 0
         Dim line As String = ""
         Dim WholeLine As String = ""
@@ -575,11 +574,11 @@ Friend Class frm5Splash
         Dim index As Integer = 0
         Dim newFileWriter As New System.IO.StreamWriter(newFile)
         Dim SDATLoc As Integer = 0
-        Dim lpos As Integer
+        Dim PDATLoc As Integer
         Dim AdjustedColHeader As Integer
 
         Dim YEARS As Integer()
-        Dim Runnum As Integer()
+        Dim SDATDay As Integer()
         Dim MAT As Integer()
         Dim DAP As Integer()
         Dim i As Integer
@@ -591,14 +590,14 @@ Friend Class frm5Splash
             line = oldFileReader.ReadLine
             ' Takes the 8 characters starting two after the first colon as the experiment name and the
             ' next 2 as its number. With the colon at column 10, these are columns 12–19 and 20–21.
-            For TotalDas = 1 To line.Length
+            For i = 1 To line.Length
                 ' name of experiment file
                 'UPGRADE_WARNING: Couldn't resolve default property of object Mid(). Click for more: 'ms-help://MS.VSCC.v90/dv_commoner/local/redirect.htm?keyword="6B35FFD5-8C3C-478E-82D7-932D2C1229DC"'
-                If Mid(line, TotalDas, 1) = ":" Then
+                If Mid(line, i, 1) = ":" Then
                     'UPGRADE_WARNING: Couldn't resolve default property of object Mid(). Click for more: 'ms-help://MS.VSCC.v90/dv_commoner/local/redirect.htm?keyword="6B35FFD5-8C3C-478E-82D7-932D2C1229DC"'
-                    ExpName = Mid(line, TotalDas + 2, 8)
+                    ExpName = Mid(line, i + 2, 8)
                     'UPGRADE_WARNING: Couldn't resolve default property of object Mid(). Click for more: 'ms-help://MS.VSCC.v90/dv_commoner/local/redirect.htm?keyword="6B35FFD5-8C3C-478E-82D7-932D2C1229DC"'
-                    ExpNo = Mid(line, TotalDas + 10, 2)
+                    ExpNo = Mid(line, i + 10, 2)
                     Exit For
                 End If
             Next
@@ -639,17 +638,17 @@ Friend Class frm5Splash
             Dim lines(index) As String
             'UPGRADE_WARNING: Lower bound of array DAP was changed from 1 to 0. Click for more: 'ms-help://MS.VSCC.v90/dv_commoner/local/redirect.htm?keyword="0F1C9BE1-AEA8-40B2-A4DD-4158A4BA87EC"'
             'UPGRADE_WARNING: Lower bound of array MAT was changed from 1 to 0. Click for more: 'ms-help://MS.VSCC.v90/dv_commoner/local/redirect.htm?keyword="0F1C9BE1-AEA8-40B2-A4DD-4158A4BA87EC"'
-            'UPGRADE_WARNING: Lower bound of array Runnum was changed from 1 to 0. Click for more: 'ms-help://MS.VSCC.v90/dv_commoner/local/redirect.htm?keyword="0F1C9BE1-AEA8-40B2-A4DD-4158A4BA87EC"'
-            ReDim DAP(index), YEARS(index), MAT(index), Runnum(index)
+            'UPGRADE_WARNING: Lower bound of array SDATDay was changed from 1 to 0. Click for more: 'ms-help://MS.VSCC.v90/dv_commoner/local/redirect.htm?keyword="0F1C9BE1-AEA8-40B2-A4DD-4158A4BA87EC"'
+            ReDim DAP(index), YEARS(index), MAT(index), SDATDay(index)
             ' InStr positions are 1-based and 0 when a label is missing.
-            lpos = InStr(WholeLine, "PDAT")
+            PDATLoc = InStr(WholeLine, "PDAT")
             HDATLoc = InStr(WholeLine, "HDAT")
             SDATLoc = InStr(WholeLine, "SDAT")
             TNAMLoc = InStr(WholeLine, "TNAM")
             'now to remove the spaces by using underscores
-            For TotalDas = TNAMLoc + 5 To WholeLine.Length
-                If Not (Mid(WholeLine, TotalDas, 1) = " ") Then
-                    AdjustedColHeader = TotalDas
+            For i = TNAMLoc + 5 To WholeLine.Length
+                If Not (Mid(WholeLine, i, 1) = " ") Then
+                    AdjustedColHeader = i
                     Exit For
                 End If
             Next
@@ -669,25 +668,25 @@ Friend Class frm5Splash
 
             newFileWriter.WriteLine(WholeLine)
 
-            For TotalDas = 1 To index
+            For i = 1 To index
                 'Read crop model's summary output file.
-                lines(TotalDas) = oldFileReader.ReadLine
+                lines(i) = oldFileReader.ReadLine
 
                 ' Each value is the last three of the four characters starting at its header's column.
-                Runnum(TotalDas) = CInt(Microsoft.VisualBasic.Right(Mid(lines(TotalDas), SDATLoc, 4), 3))
-                DAP(TotalDas) = CInt(Microsoft.VisualBasic.Right(Mid(lines(TotalDas), lpos, 4), 3))
+                SDATDay(i) = CInt(Microsoft.VisualBasic.Right(Mid(lines(i), SDATLoc, 4), 3))
+                DAP(i) = CInt(Microsoft.VisualBasic.Right(Mid(lines(i), PDATLoc, 4), 3))
                 ' HDAT is read as a seven-digit field starting three columns left of its header. The
                 ' first four digits give the year and the last three give MAT; for example, 1982110
                 ' gives 1982 and 110.
-                MAT(TotalDas) = CInt(Microsoft.VisualBasic.Right(Mid(lines(TotalDas), HDATLoc, 4), 3))
-                YEARS(TotalDas) = CInt(Microsoft.VisualBasic.Left(Mid(lines(TotalDas), HDATLoc - 3, 7), 4))
+                MAT(i) = CInt(Microsoft.VisualBasic.Right(Mid(lines(i), HDATLoc, 4), 3))
+                YEARS(i) = CInt(Microsoft.VisualBasic.Left(Mid(lines(i), HDATLoc - 3, 7), 4))
 
                 For j = TNAMLoc To (AdjustedColHeader)
                     ' Spaces inside the treatment name become underscores so the name stays one field.
                     ' The scan stops at the first double space, a tab, or one column before the next
                     ' header, and only that span is rewritten, e.g. "Low N  " becomes "Low_N  ".
-                    If Mid(lines(TotalDas), j, 2) = "  " Or Mid(lines(TotalDas), j, 1) = Chr(9) Or j = AdjustedColHeader - 1 Then
-                        Mid(lines(TotalDas), TNAMLoc, j - TNAMLoc) = Replace(lines(TotalDas), " ", "_", TNAMLoc, j - TNAMLoc)
+                    If Mid(lines(i), j, 2) = "  " Or Mid(lines(i), j, 1) = Chr(9) Or j = AdjustedColHeader - 1 Then
+                        Mid(lines(i), TNAMLoc, j - TNAMLoc) = Replace(lines(i), " ", "_", TNAMLoc, j - TNAMLoc)
                         Exit For
                     End If
                 Next
@@ -695,21 +694,21 @@ Friend Class frm5Splash
                 ' treatment names are devoid of spaces ofter get replaced
                 ' by "_". Therefore, it is very important to specify the end
                 '  of TNAM.
-            Next TotalDas
+            Next i
             oldFileReader.Close()
             oldFileReader.Dispose()
 
             '29th oct 2009
             'Revised DAP column; using day after planting obtained from PDAT.
-            For TotalDas = 1 To index
-                WholeLine = " " & MAT(TotalDas) & "  " & _
-                Runnum(TotalDas) & "   " & DAP(TotalDas) & lines(TotalDas)
+            For i = 1 To index
+                WholeLine = " " & MAT(i) & "  " & _
+                SDATDay(i) & "   " & DAP(i) & lines(i)
                 ' The year text is blanked with four spaces wherever it starts a date, that is
                 ' where three digits follow, keeping the width. The next line puts the year once
                 ' at the front.
-                WholeLine = Regex.Replace(WholeLine, CStr(YEARS(TotalDas)) & "(?=\d\d\d)", "    ")
+                WholeLine = Regex.Replace(WholeLine, CStr(YEARS(i)) & "(?=\d\d\d)", "    ")
 
-                WholeLine = " " + (CStr(YEARS(TotalDas))) + WholeLine
+                WholeLine = " " + (CStr(YEARS(i))) + WholeLine
                 ' InStr gives 0 when the text is absent, which equals False. "-99" becomes "  0" of
                 ' the same width, so missing summary values are graphed as zero.
                 While InStr(1, WholeLine, "-99") <> False
@@ -720,7 +719,7 @@ Friend Class frm5Splash
                 WholeLine = Mid(WholeLine, 1, 30) + Mid(WholeLine, SDATLoc + 21)
 
                 newFileWriter.WriteLine(WholeLine)
-            Next TotalDas
+            Next i
         Finally
             oldFileReader.Close()
             newFileWriter.Close()
@@ -742,9 +741,9 @@ Friend Class frm5Splash
         Dim runCount As Integer
         Dim lines() As String = Nothing
         Dim YEARS() As Integer = Nothing
-        Dim TotalDas As Integer = 0
+        Dim TailLoc As Integer = 0
         Dim TNAMLoc As Integer = 0
-        Dim HDATLen As Integer
+        Dim TNLen As Integer
         Dim newFileWriter As New System.IO.StreamWriter(newFile)
         Dim tmpStr As String = ""
         Try
@@ -820,16 +819,16 @@ Friend Class frm5Splash
 
             'finding the lengths is not a general way to parse the string
             TNAMLoc = totlines.IndexOf("TN")
-            HDATLen = totlines.IndexOf("CR") - totlines.IndexOf("TN") + 1 'to find length of TRT column
-            TotalDas = totlines.IndexOf("CR") + 4
-            totlines = "@YEAR    " + Mid(totlines, 2, 3) + Mid(totlines, TNAMLoc, HDATLen) + Mid(totlines, TotalDas) ' Removing RUNNO and adding TRTNO and attaching YEAR to the begining of the string.
+            TNLen = totlines.IndexOf("CR") - totlines.IndexOf("TN") + 1 'to find length of TRT column
+            TailLoc = totlines.IndexOf("CR") + 4
+            totlines = "@YEAR    " + Mid(totlines, 2, 3) + Mid(totlines, TNAMLoc, TNLen) + Mid(totlines, TailLoc) ' Removing RUNNO and adding TRTNO and attaching YEAR to the begining of the string.
             totlines = Replace(totlines, "RUN", "TREAT")
 
             newFileWriter.WriteLine(totlines)
 
             ' Each row takes its year from the two digits at columns 10–11, with century 19
             ' above 50 and 20 otherwise, so 82 becomes 1982 and 05 becomes 2005. The row is
-            ' rebuilt from columns 1–5, the treatment span and the tail from TotalDas, matching
+            ' rebuilt from columns 1–5, the treatment span and the tail from TailLoc, matching
             ' the header slices.
             For runCount = 1 To index
                 ' Read summary output file.
@@ -838,7 +837,7 @@ Friend Class frm5Splash
                 'UPGRADE_WARNING: Couldn't resolve default property of object Mid(). Click for more: 'ms-help://MS.VSCC.v90/dv_commoner/local/redirect.htm?keyword="6B35FFD5-8C3C-478E-82D7-932D2C1229DC"'
                 YEARS(runCount) = CInt(If(Val(Mid(lines(runCount), 10, 2)) > 50, "19", "20") & Mid(lines(runCount), 10, 2)) ' Temporarirly extracting and saving the YEAR into the array - YEARS().
                 'UPGRADE_WARNING: Couldn't resolve default property of object Mid(). Click for more: 'ms-help://MS.VSCC.v90/dv_commoner/local/redirect.htm?keyword="6B35FFD5-8C3C-478E-82D7-932D2C1229DC"'
-                lines(runCount) = " " & YEARS(runCount) & "    " & Mid(lines(runCount), 1, 5) & Mid(lines(runCount), TNAMLoc, HDATLen) & Mid(lines(runCount), TotalDas) ' Inserting the saved YEAR into lines().
+                lines(runCount) = " " & YEARS(runCount) & "    " & Mid(lines(runCount), 1, 5) & Mid(lines(runCount), TNAMLoc, TNLen) & Mid(lines(runCount), TailLoc) ' Inserting the saved YEAR into lines().
             Next
 
             oldFileReader.Close()
