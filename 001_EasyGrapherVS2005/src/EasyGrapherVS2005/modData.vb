@@ -364,7 +364,7 @@ Module modData
         Dim mmAND_mxzero_flag As Boolean
         Dim temp_array(,), final_array(,) As String
         Dim enum_all_array As LinkedList(Of Array).Enumerator
-        Dim lst_true_headers, current_DictEntry, MeasuredOnly, SimulatedOnly As List(Of String)
+        Dim lst_true_headers, current_DictEntry, InBoth, SimulatedOnly As List(Of String)
         Dim index As Integer
         Dim all_Comp_worksheet As Excel.Worksheet
         Dim order_list As List(Of String)
@@ -372,8 +372,8 @@ Module modData
         Dim write_flag, address_flag As Boolean
         Dim transfer_array(,) As String
         Dim transfer_array2(,) As String
-        Dim run As String
-        Dim run_list As List(Of String)
+        Dim var_name As String
+        Dim ordered_vars As List(Of String)
         Dim _title As String
         Dim measured_vals, simulated_vals As List(Of Double)
         Dim title_hash, all_hash, ind_run_hash As Hashtable
@@ -405,40 +405,40 @@ Module modData
             write_flag = True
             address_flag = True
             mmAND_mxzero_flag = False
-            MeasuredOnly = New List(Of String)
+            InBoth = New List(Of String)
             SimulatedOnly = New List(Of String)
-            ' MeasuredOnly ends up holding the variables present in both files. SimulatedOnly
+            ' InBoth holds the variables present in both files. SimulatedOnly
             ' holds the rest, which pass through the loop without output because the block below
             ' needs a measured entry.
-            For Each run In g_Simulation_hash.Keys
-                If g_Empirical_hash.ContainsKey(run) Then
-                    MeasuredOnly.Add(run)
+            For Each var_name In g_Simulation_hash.Keys
+                If g_Empirical_hash.ContainsKey(var_name) Then
+                    InBoth.Add(var_name)
                 Else
-                    SimulatedOnly.Add(run)
+                    SimulatedOnly.Add(var_name)
                 End If
             Next
             ' For the XY graph sheet, measured variables are taken in the order they were read
             ' from the measured file. Otherwise they come in Hashtable order, which is not
             ' defined.
             If worksheetName = "XY-Graph-Data" Then
-                run_list = New List(Of String)
+                ordered_vars = New List(Of String)
                 For Each hdr As String In lst_measured_headers
-                    If MeasuredOnly.Contains(hdr) Then
-                        run_list.Add(hdr)
+                    If InBoth.Contains(hdr) Then
+                        ordered_vars.Add(hdr)
                     End If
                 Next
-                MeasuredOnly = New List(Of String)
-                MeasuredOnly = run_list
+                InBoth = New List(Of String)
+                InBoth = ordered_vars
 
             End If
 
             current_DictEntry = New List(Of String)
-            For Each run In MeasuredOnly
-                current_DictEntry.Add(run)
+            For Each var_name In InBoth
+                current_DictEntry.Add(var_name)
             Next
 
-            For Each run In SimulatedOnly
-                current_DictEntry.Add(run)
+            For Each var_name In SimulatedOnly
+                current_DictEntry.Add(var_name)
             Next
 
             For Each _title In current_DictEntry
@@ -1211,10 +1211,10 @@ Module modData
 
         Dim hash_line As New Hashtable
         Dim field_ctr_max As New List(Of Integer)
-        Dim day_row As Integer = 0
+        Dim bottom_line As Integer = 0
         Dim return_flag As Boolean = False
-        Dim return_coords_list As New List(Of Integer)
-        Dim header_row As New List(Of Integer)
+        Dim header_rows As New List(Of Integer)
+        Dim block_end_rows As New List(Of Integer)
 
 
         For Each m As Match In AllMatches
@@ -1228,22 +1228,22 @@ Module modData
             row_ctr += 1
             Dim temp_comp As System.Text.RegularExpressions.CaptureCollection = m.Groups(2).Captures
             col_ctr = Math.Max(col_ctr, temp_comp.Count)
-            ' The end-of-block test runs before day_row and return_flag are updated for this line.
-            ' This way the header line cannot end its own block, and day_row still holds the
+            ' The end-of-block test runs before bottom_line and return_flag are updated for this line.
+            ' This way the header line cannot end its own block, and bottom_line still holds the
             ' previous non-blank row.
             If return_flag = True And (Regex.IsMatch(m.Value, "[a-zA-Z%$#+]", RegexOptions.Compiled) Or row_ctr = AllMatches.Count) Then
-                header_row.Add(day_row)
+                block_end_rows.Add(bottom_line)
                 return_flag = False
             End If
             If m.Groups(8).Captures.Count <> 0 Then
-                return_coords_list.Add(row_ctr)
+                header_rows.Add(row_ctr)
                 field_ctr_max.Add(temp_comp.Count)
                 return_flag = True
             End If
 
             If m.Groups(1).Captures.Count <> 0 Then
 
-                day_row = row_ctr
+                bottom_line = row_ctr
             End If
 
             field_ctr = 0
@@ -1275,26 +1275,26 @@ Module modData
 
         g_Empirical_hash = New Hashtable
         Dim DictString As New Text.StringBuilder()
-        Dim NoDataFlag As Boolean = False
+        Dim HasDataFlag As Boolean = False
 
         'loop through assembled fields.
-        Dim last_array_index As Integer = return_coords_list.Count
+        Dim last_array_index As Integer = header_rows.Count
         ' Rebuilt in the order variables appear in the file. Get_CoorelateData later trims it to
         ' the variables that paired.
         lst_measured_headers = New List(Of String)
         Dim _col_edge_label As String = ""
         For _j As Integer = 0 To last_array_index - 1
-            'return_coords_list(j) is an enumerator for the rows
+            'header_rows(j) is an enumerator for the rows
             'in the excel data containing column names.
             Dim k As Integer
 
-            k = return_coords_list(_j)
-            Dim i_end As Integer = header_row(_j)
-            Dim i_begin As Integer = return_coords_list(_j) + 1
-            ' NoDataFlag becomes True when any block has at least one data row. Without one, no
+            k = header_rows(_j)
+            Dim i_end As Integer = block_end_rows(_j)
+            Dim i_begin As Integer = header_rows(_j) + 1
+            ' HasDataFlag becomes True when any block has at least one data row. Without one, no
             ' Measured sheet is written.
             If i_end >= i_begin Then
-                NoDataFlag = True
+                HasDataFlag = True
             End If
 
             'reset loop variables
@@ -1356,7 +1356,7 @@ Module modData
             Next
 
         Next
-        If g_Empirical_hash.Count = 0 Or NoDataFlag = False Then
+        If g_Empirical_hash.Count = 0 Or HasDataFlag = False Then
             Exit Sub
         End If
         'copy the empirical data to a new worksheet
@@ -1610,17 +1610,17 @@ Module modData
         Dim queryString, index_string, file_contents As String
         Dim AllMatches As MatchCollection
         Dim col_ctr, row_ctr As Integer
-        Dim return_coords_list As List(Of Integer)
-        Dim first_row As List(Of Integer)
-        Dim return_cnt, alpha_cnt, bottom_line, value_counter As Integer
-        Dim evap_list As List(Of Integer)
+        Dim header_rows As List(Of Integer)
+        Dim block_end_rows As List(Of Integer)
+        Dim last_data_row, first_data_row, bottom_line, value_counter As Integer
+        Dim field_ctr_max As List(Of Integer)
         Dim midList_hash As Hashtable
         Dim label, runckey As String
         Dim intercepting_array(,) As String
         Dim DataLabels As New ListBox
-        Dim set_m_cnt, size_list, writeColCount As Integer
+        Dim set_m_cnt, size_list, block_row_count As Integer
         Dim SimWorksheet As Excel.Worksheet
-        Dim backwards_cde As String
+        Dim run_number As String
         Dim hash_line As New Hashtable
         Dim index_flag As Boolean
         Dim eval_row, eval_col As Integer
@@ -1643,11 +1643,11 @@ Module modData
         value_counter = 0
         set_m_cnt = 0
         row_ctr = 0
-        return_cnt = 0
-        return_coords_list = New List(Of Integer)
-        evap_list = New List(Of Integer)
+        last_data_row = 0
+        header_rows = New List(Of Integer)
+        field_ctr_max = New List(Of Integer)
         index_flag = False
-        first_row = New List(Of Integer)
+        block_end_rows = New List(Of Integer)
         Dim counter_2 As Integer
         Dim label_list As New List(Of String)
         For Each m As Match In AllMatches
@@ -1701,12 +1701,12 @@ Module modData
             ' values stay inside it. Otherwise any letter ends the block.
             If frm5Splash.BARPLOT = False Then
                 If index_flag = True And (Regex.IsMatch(m.Value, "[a-zA-Z%$#+]", RegexOptions.Compiled) Or row_ctr = AllMatches.Count) Then
-                    first_row.Add(bottom_line)
+                    block_end_rows.Add(bottom_line)
                     index_flag = False
                 End If
             Else
                 If index_flag = True And (Regex.IsMatch(m.Value, "[%*$#+]", RegexOptions.Compiled) Or row_ctr = AllMatches.Count) Then
-                    first_row.Add(bottom_line)
+                    block_end_rows.Add(bottom_line)
                     index_flag = False
                 End If
 
@@ -1715,8 +1715,8 @@ Module modData
 
             If m.Groups(8).Captures.Count <> 0 Then
 
-                return_coords_list.Add(row_ctr)
-                evap_list.Add(temp_comp.Count)
+                header_rows.Add(row_ctr)
+                field_ctr_max.Add(temp_comp.Count)
                 index_flag = True
 
             End If
@@ -1737,7 +1737,7 @@ Module modData
         Next m
         Dim final_array(row_ctr - 1, col_ctr - 1) As String
 
-        Dim evaluation_array(row_ctr - 1, col_ctr * return_coords_list.Count - 1) As String
+        Dim evaluation_array(row_ctr - 1, col_ctr * header_rows.Count - 1) As String
 
         For row As Integer = 1 To row_ctr
             For col As Integer = 1 To col_ctr
@@ -1766,34 +1766,34 @@ Module modData
 
         ' Variables are created only from the first header block. In later blocks, a column with
         ' another name finds no table, the cast below throws, and the empty Catch skips it.
-        Dim max_col As Integer = return_coords_list(0)
+        Dim header_row As Integer = header_rows(0)
 
-        For i_column As Integer = 1 To evap_list(0)
+        For i_column As Integer = 1 To field_ctr_max(0)
 
             midList_hash = New Hashtable
-            label = MakeLabel(final_array(max_col - 1, i_column - 1))
+            label = MakeLabel(final_array(header_row - 1, i_column - 1))
 
             g_Simulation_hash(label) = midList_hash
             g_headerList.AddLast(label)
 
         Next
         Dim evaluation_list As New List(Of String)
-        size_list = return_coords_list.Count
+        size_list = header_rows.Count
         intercepting_array = New String(10, col_ctr - 1) {}
         For m As Integer = 0 To size_list - 1
-            alpha_cnt = return_coords_list(m) + 1
-            return_cnt = first_row(m)
-            max_col = return_coords_list(m)
-            backwards_cde = label_list(m)
-            For n_col As Integer = 1 To evap_list(m)
+            first_data_row = header_rows(m) + 1
+            last_data_row = block_end_rows(m)
+            header_row = header_rows(m)
+            run_number = label_list(m)
+            For n_col As Integer = 1 To field_ctr_max(m)
                 midList_hash = New Hashtable
-                label = MakeLabel(final_array(max_col - 1, n_col - 1))
-                runckey = MakeLabel(backwards_cde)
+                label = MakeLabel(final_array(header_row - 1, n_col - 1))
+                runckey = MakeLabel(run_number)
                 ' coords covers the block's data rows in that column; for example column 3, rows
                 ' 10 to 40 gives C10:C40.
-                midList_hash("coords") = ToAlpha(n_col) & alpha_cnt & ":" & ToAlpha(n_col) & return_cnt
+                midList_hash("coords") = ToAlpha(n_col) & first_data_row & ":" & ToAlpha(n_col) & last_data_row
 
-                For row As Integer = alpha_cnt To return_cnt
+                For row As Integer = first_data_row To last_data_row
 
                     evaluation_list.Add(final_array(row - 1, n_col - 1))
                     ' In evaluate mode, columns 5 and up are copied side by side into
@@ -1811,7 +1811,7 @@ Module modData
                 If n_col >= 5 Then
                     ' Row count of the block, for example rows 10 to 40 give 31. The last block's
                     ' count ends up in num_Rows.
-                    writeColCount = return_cnt + 1 - alpha_cnt
+                    block_row_count = last_data_row + 1 - first_data_row
                     eval_col = eval_col + 1
 
                 End If
@@ -1833,7 +1833,7 @@ Module modData
         If label_list.Count = 1 And file_name.ToUpper.Contains("SOILNI") Then
             Dim zero As Integer = 0
             Dim k As Integer = 12
-            For k = return_coords_list(0) To first_row(0) - 1
+            For k = header_rows(0) To block_end_rows(0) - 1
                 final_array(k, 2) = CStr(zero)
                 zero = zero + 1
 
@@ -1842,12 +1842,12 @@ Module modData
         End If
 
 
-        num_Rows = writeColCount
+        num_Rows = block_row_count
 
         If frm5Splash.EVALUATE = True Then
 
 
-            evalStats(evaluation_array, writeColCount, eval_col)
+            evalStats(evaluation_array, block_row_count, eval_col)
 
         End If
 
