@@ -2343,14 +2343,10 @@ Module modData
         TextToNumber(objWorkSheet)
 
         With wsArray
-            Dim col As String
-            Dim row As String
             For i As Integer = 0 To transfer_array.GetUpperBound(0)
                 For j As Integer = 0 To transfer_array.GetUpperBound(1)
 
                     If transfer_array(i, j) = "." Or transfer_array(i, j) = " " Then
-                        col = ToAlpha(j + 1)
-                        row = i + 1
 
                         .Item(i + 1, j + 1) = Nothing
 

@@ -57,28 +57,18 @@ Module modGraphics
         Dim objVerticalAxis As Axis
         Dim objHorizontalAxis As Axis
 
-        Dim r1 As String
-        Dim r2 As String
         Dim empirical_coords As String
         Dim simulated_coords As String
-        Dim cell_coords As String
-        Dim golden_ratio As Double = (1 + Math.Sqrt(5)) / 2
         Dim x_start As String
         Dim y_start As String
         Dim csx_end As String
         Dim csy_end As String
         Dim strNumber As String
         Dim series_counter As Integer = 0
-        Dim row_index As Integer
-        Dim column_counter As Integer
-        Dim page_counter As Integer
         Dim header As String
-        Dim date_list As List(Of String) = New List(Of String)
         Dim objChartTitle As ChartTitle
 
-        Dim series_length As Integer = 8
 
-        Dim objPreviousWorkSheet As Worksheet = g_Correlated_hash("compworksheet")
         Dim objPageSetup As PageSetup
 
         ' PageSetup works in points, hence the conversion from centimetres.
@@ -97,23 +87,16 @@ Module modGraphics
         Get_CoorelateData(g_objWorkBook, "XY-Graph-Data")
         PlaceStatsOn(g_objWorkBook.Worksheets("XY-Graph-Data"))
 
-        row_index = 1
-        column_counter = 1
-        r1 = ""
-        r2 = ""
 
         Dim ColorIndex As Integer
         Dim chart_counter As Integer = 1
         Dim row_counter As Integer = 1
         Dim row_page_offset As Integer = 0
 
-        Dim l_AnnotatePoints As Boolean = False
 
         Dim chkRUNbox As CheckedListBox
         chkRUNbox = frm8Select.getCheckBox()
 
-        Dim xpos As Integer = 0
-        Dim ypos As Integer = 0
 
         Dim objXYGraphDataWorkSheet As Worksheet
         objXYGraphDataWorkSheet = g_objExcel.Worksheets("XY-Graph-Data")
@@ -147,7 +130,6 @@ Module modGraphics
                 simulated_coords = g_Correlated_hash(header)(g_inv_run_to_label(chkRUNbox.CheckedItems(k - 1).ToString()).ToString())("simulated_coords").ToString
                 empirical_coords = g_Correlated_hash(header)(g_inv_run_to_label(chkRUNbox.CheckedItems(k - 1).ToString()).ToString())("measured_coords").ToString
 
-                cell_coords = ""
                 csx_end = simulated_coords
                 csy_end = empirical_coords
                 If k = 1 Then
@@ -424,16 +406,11 @@ Module modGraphics
                 .PlotArea.Height = .ChartArea.Height - 12 - 10
 
             End With
-            column_counter = 1
-            row_index += 2
-            page_counter = 1
-            xpos = 0
         Next
 
         objDestinationWorkSheet.Activate()
         objDestinationWorkSheet.PageSetup.Zoom = 100
 
-        objPreviousWorkSheet = Nothing
 
         ' A sheet named "Measured" must exist. After both moves, the order is destination sheet,
         ' XY-Graph-Data, Measured.
@@ -541,7 +518,6 @@ Module modGraphics
         Dim objCurrentChart As Excel.Chart
         Dim objSeriesCollection As Excel.SeriesCollection
         Dim objVerticalAxis As Excel.Axis, objHorizontalAxis As Excel.Axis
-        Dim chartcounter As Integer
         Dim y_var As String, run_name As String
         Dim coord_x As String
         Dim coord_y As String
@@ -553,7 +529,6 @@ Module modGraphics
         ElseIf x_var = "Time" Then
             x_var = MakeLabel("DAS")
         End If
-        chartcounter = 9
 
         For Each y_label As String In chkVALUEbox.CheckedItems
 
@@ -642,7 +617,6 @@ Module modGraphics
                         If g_Empirical_hash(y_var).ContainsKey(run_name) Then
                             Plot_MeasuredPointsSeries(objSeriesCollection, x_var, y_var, run_name, run_name)
 
-                            chartcounter = 26
 
 
                         End If
@@ -674,7 +648,6 @@ Module modGraphics
                 End With
 
             End With
-            chartcounter = 9
 
 
             objHorizontalAxis = objCurrentChart.Axes(XlAxisType.xlCategory)
@@ -758,7 +731,6 @@ Module modGraphics
     Sub Plot_MeasuredPointsSeries(ByRef objSeriesCollection As Excel.SeriesCollection, ByVal x_var As String, ByVal header As String, ByVal run_name As String, ByVal color As String)
 
         Dim ColorIndex As Integer
-        Dim year As String
         Dim objcurrentseries As Excel.Series
 
         objcurrentseries = objSeriesCollection.NewSeries
@@ -771,14 +743,12 @@ Module modGraphics
             ' series added above and returns. On the other path, errors reach the caller.
             On Error GoTo L0
 
-            Dim x_save As Range
             Dim start_das As String
             Dim date_list As List(Of String)
             date_list = g_Empirical_hash(header)(run_name)("date_list")
 
             Dim DAS_list(date_list.Count) As Double
             Dim start_date As String
-            Dim date_test As String
             Dim decadeYear As String
             Dim start_yy As String
             Dim start_doy As String
@@ -791,7 +761,6 @@ Module modGraphics
             start_doy = start_date.Substring(4, 3)
             'For Measured and Predicted
             For j As Integer = 0 To date_list.Count - 1
-                date_test = date_list(j).Substring(0, 2)
                 ' "95130" gives "95" and "130"; "5130" gives "05" and "130".
                 If date_list(j).Length = 4 Then
                     decadeYear = "0" & date_list(j).Substring(0, 1)
@@ -819,9 +788,7 @@ Module modGraphics
 
         objcurrentseries.Values = g_objWorkBook.Sheets("Measured").Range(y_coords)
 
-        Dim data_range As Excel.Range
 
-        data_range = g_objWorkBook.Sheets("Measured").Range(y_coords)
         objcurrentseries.Name = header
         Dim int_color As Integer = CInt(Regex.Match(color, "\d+", RegexOptions.Compiled).Value)
 
@@ -856,7 +823,6 @@ L0:
         Dim objCurrentChart As Excel.Chart
         Dim objCurrentSeries As Excel.Series
         Dim objSeriesCollection As Excel.SeriesCollection
-        Dim objVerticalAxis As Excel.Axis, objHorizontalAxis As Excel.Axis
         Dim ChartObjectCount, ShapeCount As Integer
         Dim objRange As Range
 
@@ -865,7 +831,6 @@ L0:
 
 
         objDestinationWorkSheet.PageSetup.Zoom = 50
-        Dim chartcounter As Integer = 1
         Dim columnwidth As Integer = 1
         Dim banner = 0
         For i As Integer = g_objExcel.Charts.Count To 1 Step -1
@@ -886,7 +851,6 @@ L0:
             ' destination must start with no shapes.
             objDestinationWorkSheet.Shapes.Item(ShapeCount).Top = columnwidth - banner + ((ShapeCount - 1) \ 3) * (objDestinationWorkSheet.Shapes.Item(ShapeCount).Height + 6)
             objDestinationWorkSheet.Shapes.Item(ShapeCount).Left = 1 + (((ShapeCount - 1) Mod 3) * (objDestinationWorkSheet.Shapes.Item(ShapeCount).Width + 6))
-            chartcounter += 1
 
             ChartObjectCount = objDestinationWorkSheet.ChartObjects.Count
             Dim objExcelChartObject As ChartObject
@@ -1077,8 +1041,6 @@ L0:
         objRange.Select()
         g_objExcel.Windows(1).DisplayGridlines = True
 
-        objVerticalAxis = Nothing
-        objHorizontalAxis = Nothing
         objCurrentChart = Nothing
         objCurrentSeries = Nothing
         objSeriesCollection = Nothing
