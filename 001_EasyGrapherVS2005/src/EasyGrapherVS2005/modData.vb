@@ -377,7 +377,7 @@ Module modData
         Dim _title As String
         Dim measured_vals, simulated_vals As List(Of Double)
         Dim title_hash, all_hash, ind_run_hash As Hashtable
-        Dim sim_index, val_ctr, i_measure_col As Integer
+        Dim sim_index, val_ctr, i_measure_row As Integer
         Dim se_mx_mxzero_array(,) As Boolean
         Dim mxzero_flag As Boolean
         Dim sim_year, sim_final_list, sim_val_list As List(Of String)
@@ -509,7 +509,7 @@ Module modData
 
                                 Continue For
                             End Try
-                            i_measure_col = 3
+                            i_measure_row = 3
                             day_hash = g_Simulation_hash("DAY OF YEAR")
                             sim_dayOfyear_hash = day_hash(_run)
                             sim_final_list = sim_dayOfyear_hash("value_list")
@@ -684,20 +684,20 @@ Module modData
                                             'write flag will only move down if there is a measured and simulated value at the beginning of the run.
                                             If cell_zero <> "-99" Or cell_one <> "-99" Then
                                                 _MaxRows = Math.Max(_MaxRows, row)
-                                                i_measure_col = Math.Max(i_measure_col, row)
+                                                i_measure_row = Math.Max(i_measure_row, row)
 
                                                 write_flag = False
                                             End If
 
                                         End If
 
-                                        ' address_flag is reset after each run, so i_measure_col
+                                        ' address_flag is reset after each run, so i_measure_row
                                         ' is the first non-empty pair row of each run. It is at
                                         ' least 3, the first row below the two header rows.
                                         If address_flag = True Then
                                             If cell_zero <> "-99" Or cell_one <> "-99" Then
 
-                                                i_measure_col = Math.Max(i_measure_col, row)
+                                                i_measure_row = Math.Max(i_measure_row, row)
                                                 address_flag = False
 
                                             End If
@@ -712,8 +712,8 @@ Module modData
 
                             Next
 
-                            ind_run_hash("simulated_coords") = ToAlpha(i_global_col + 1) & i_measure_col & ":" & ToAlpha(i_global_col + 1) & row
-                            ind_run_hash("measured_coords") = ToAlpha(i_global_col + 2) & i_measure_col & ":" & ToAlpha(i_global_col + 2) & row
+                            ind_run_hash("simulated_coords") = ToAlpha(i_global_col + 1) & i_measure_row & ":" & ToAlpha(i_global_col + 1) & row
+                            ind_run_hash("measured_coords") = ToAlpha(i_global_col + 2) & i_measure_row & ":" & ToAlpha(i_global_col + 2) & row
                             ind_run_hash("simulated_list") = run_simulated
                             ind_run_hash("measured_list") = run_measured
 
@@ -744,7 +744,7 @@ Module modData
                             year_hash = g_Simulation_hash("YEAR")
                             sim_year_hash = year_hash(_run)
                             sim_year = sim_year_hash("value_list")
-                            i_measure_col = 3
+                            i_measure_row = 3
                             day_hash = g_Simulation_hash("DAY OF YEAR")
                             ' A run missing from the DAY OF YEAR table ends the loop over runs for
                             ' this variable, not just this run.
@@ -916,7 +916,7 @@ Module modData
                                             'write flag will only move down if there is a measured and simulated value at the beginning of the run.
                                             If cell_zero <> "-99" Or cell_one <> "-99" Then
                                                 _MaxRows = Math.Max(_MaxRows, row)
-                                                i_measure_col = Math.Max(i_measure_col, row)
+                                                i_measure_row = Math.Max(i_measure_row, row)
 
                                                 write_flag = False
                                             End If
@@ -927,7 +927,7 @@ Module modData
 
                                         If address_flag = True Then
                                             If cell_zero <> "-99" Or cell_one <> "-99" Then
-                                                i_measure_col = Math.Max(i_measure_col, row)
+                                                i_measure_row = Math.Max(i_measure_row, row)
                                                 address_flag = False
                                             End If
 
@@ -938,8 +938,8 @@ Module modData
 
                             Next
 
-                            ind_run_hash("simulated_coords") = ToAlpha(i_global_col + 1) & i_measure_col & ":" & ToAlpha(i_global_col + 1) & row
-                            ind_run_hash("measured_coords") = ToAlpha(i_global_col + 2) & i_measure_col & ":" & ToAlpha(i_global_col + 2) & row
+                            ind_run_hash("simulated_coords") = ToAlpha(i_global_col + 1) & i_measure_row & ":" & ToAlpha(i_global_col + 1) & row
+                            ind_run_hash("measured_coords") = ToAlpha(i_global_col + 2) & i_measure_row & ":" & ToAlpha(i_global_col + 2) & row
                             ind_run_hash("simulated_list") = run_simulated
                             ind_run_hash("measured_list") = run_measured
 
@@ -2013,9 +2013,9 @@ Module modData
         ' Run keys are read from the table under the last key enumerated in g_Simulation_hash.
         ' When that value is not a variable table, the cast throws and the DAY OF YEAR table is
         ' used instead.
-        Dim index As String = ""
+        Dim last_key As String = ""
         For Each k As String In g_Simulation_hash.Keys
-            index = k
+            last_key = k
 
         Next
         Dim string_sorter As New classStringSorting
@@ -2024,14 +2024,14 @@ Module modData
         Try
 
 
-            For Each p As String In DirectCast(g_Simulation_hash(index), Hashtable).Keys
+            For Each p As String In DirectCast(g_Simulation_hash(last_key), Hashtable).Keys
                 h = p
                 mysortedlist.Add(h, h)
 
             Next
         Catch ex As Exception
-            index = "DAY OF YEAR"
-            For Each e As String In DirectCast(g_Simulation_hash(index), Hashtable).Keys
+            last_key = "DAY OF YEAR"
+            For Each e As String In DirectCast(g_Simulation_hash(last_key), Hashtable).Keys
                 h = e
                 mysortedlist.Add(h, h)
             Next
