@@ -280,11 +280,11 @@ restart:
     End Sub
 
     Public Sub formatSummaryFile(oldFile As String, newFile As String)
-        Dim j As Integer
-        Dim expNumber, cultNumber As String
+        Dim hdatLoc As Integer
+        Dim expNumber, cropCode As String
         expNumber = ""
-        cultNumber = ""
-        Dim eof, tmp As String
+        cropCode = ""
+        Dim line, tmp As String
         Dim sr As New IO.StreamReader(oldFile)
         Dim sr2 As IO.StreamReader = Nothing
         ' tmp.txt and tmp2.txt live in the current working directory and are deleted at the end.
@@ -293,37 +293,37 @@ restart:
         Try
             Dim j2 As Integer
             Dim x, l, k, n As Integer
-            Dim temp(), temp3() As String
+            Dim temp(), trtName() As String
             Dim i As Integer
-            Dim Value(), Value2(), cultureTrtn(), arrayLine() As Integer
-            Dim n2, k2 As Integer
+            Dim pdatDay(), hdatDay(), sdatDay(), plantingYear() As Integer
+            Dim sdatLoc, k2 As Integer
             Dim year As Integer
             year = -99
             n = 0
-            eof = sr.ReadLine()
+            line = sr.ReadLine()
             ' The experiment code is the 8 characters starting two after the first ":", and the next 2
             ' characters after that are copied too.
-            For i = 1 To eof.Length Step 1
-                If (Mid(eof, i, 1)) = ":" Then
-                    expNumber = Mid(eof, i + 2, 8)
-                    cultNumber = Mid(eof, i + 10, 2)
+            For i = 1 To line.Length Step 1
+                If (Mid(line, i, 1)) = ":" Then
+                    expNumber = Mid(line, i + 2, 8)
+                    cropCode = Mid(line, i + 10, 2)
                     Exit For
                 End If
             Next
 
-            w.WriteLine(eof)
+            w.WriteLine(line)
             w.WriteLine()
             w.WriteLine("*RUN  1")
             w.WriteLine("")
-            w.WriteLine(" EXPERIMENT        : " & expNumber & " " & cultNumber & " ")
+            w.WriteLine(" EXPERIMENT        : " & expNumber & " " & cropCode & " ")
             w.WriteLine()
             sr.ReadLine()
             w.WriteLine(sr.ReadLine())
 
             tmp = sr.ReadLine()
             Do Until sr.EndOfStream = True
-                Debug.WriteLine(eof)
-                eof = sr.ReadLine()
+                Debug.WriteLine(line)
+                line = sr.ReadLine()
                 n += 1
             Loop
             sr.Close()
@@ -334,16 +334,16 @@ restart:
             Next
 
             ReDim temp(n - 1)
-            ReDim Value(n - 1)
-            ReDim arrayLine(n - 1)
-            ReDim Value2(n - 1)
-            ReDim cultureTrtn(n - 1)
-            ReDim temp3(n - 1)
+            ReDim pdatDay(n - 1)
+            ReDim plantingYear(n - 1)
+            ReDim hdatDay(n - 1)
+            ReDim sdatDay(n - 1)
+            ReDim trtName(n - 1)
             ' These are 1-based column positions of the header names, and the data rows are cut at the
             ' same positions.
             k2 = InStr(tmp, "PDAT", CompareMethod.Binary)
-            j = InStr(tmp, "HDAT", CompareMethod.Binary)
-            n2 = InStr(tmp, "SDAT", CompareMethod.Binary)
+            hdatLoc = InStr(tmp, "HDAT", CompareMethod.Binary)
+            sdatLoc = InStr(tmp, "SDAT", CompareMethod.Binary)
             k = InStr(tmp, "TNAM", CompareMethod.Binary)
 
             For l = k + 5 To tmp.Length
@@ -355,7 +355,7 @@ restart:
             tmp = "@YEAR DOY  DAS   DAP   TNAME " & Mid((tmp), 5)
 
             ' Keeps the first 36 characters and resumes 25 characters past SDAT.
-            tmp = Mid(tmp, 1, 36) & Mid(tmp, n2 + 25)
+            tmp = Mid(tmp, 1, 36) & Mid(tmp, sdatLoc + 25)
             If Not (UCase(oldFile)).Contains("SEQUENCE") Then
                 tmp = Replace(tmp, "RUNNO", "RUN  ")
             End If
@@ -365,33 +365,33 @@ restart:
                 temp(l) = sr.ReadLine()
                 ' Spaces in the 25-character treatment name become underscores, so the whitespace
                 ' split below keeps it as one field.
-                temp3(l) = temp(l).Substring(k - 1, 25).Trim.Replace(" ", "_").PadRight(25)
-                cultureTrtn(l) = CInt(Strings.Right(Mid(temp(l), n2, 4), 3))
-                Value(l) = CInt(Strings.Right(Mid(temp(l), k2, 4), 3))
-                Value2(l) = CInt(Strings.Right(Mid(temp(l), j, 4), 3))
+                trtName(l) = temp(l).Substring(k - 1, 25).Trim.Replace(" ", "_").PadRight(25)
+                sdatDay(l) = CInt(Strings.Right(Mid(temp(l), sdatLoc, 4), 3))
+                pdatDay(l) = CInt(Strings.Right(Mid(temp(l), k2, 4), 3))
+                hdatDay(l) = CInt(Strings.Right(Mid(temp(l), hdatLoc, 4), 3))
                 ' The date field spans seven digits, YYYYDDD, ending three places past the header's
                 ' start. With PDAT at column 100 the date sits in 97-103, the year in 97-100 and the
                 ' day of year in 101-103.
-                arrayLine(l) = CInt(Strings.Left(Mid(temp(l), k2 - 3, 7), 4))
+                plantingYear(l) = CInt(Strings.Left(Mid(temp(l), k2 - 3, 7), 4))
             Next
 
             sr.Close()
             sr.Dispose()
 
             For k = 0 To n - 1 Step 1
-                tmp = " " & Value2(k).ToString("000") & "  " & cultureTrtn(k).ToString("000") & "   " & Value(k).ToString("000") & "   " & temp3(k) & temp(k)
+                tmp = " " & hdatDay(k).ToString("000") & "  " & sdatDay(k).ToString("000") & "   " & pdatDay(k).ToString("000") & "   " & trtName(k) & temp(k)
                 ' Removes the planting year, and the year after it, wherever either is followed by
                 ' three digits. This turns each YYYYDDD date into four spaces plus DDD, even when
                 ' harvest falls in the next year. A date two years later keeps its year.
-                tmp = Regex.Replace(tmp, arrayLine(k).ToString("0000") & "(?=\d\d\d)|" & (arrayLine(k) + 1).ToString("0000") & "(?=\d\d\d)", "    ")
-                tmp = " " & arrayLine(k) & tmp
+                tmp = Regex.Replace(tmp, plantingYear(k).ToString("0000") & "(?=\d\d\d)|" & (plantingYear(k) + 1).ToString("0000") & "(?=\d\d\d)", "    ")
+                tmp = " " & plantingYear(k) & tmp
 
                 ' Every -99 becomes "  0" of the same width, so the columns stay in place.
                 Do Until (InStr(1, tmp, "-99") = 0)
                     tmp = Replace(tmp, "-99", "  0")
                 Loop
 
-                tmp = Mid(tmp, 1, 57) & " " & Mid(tmp, n2 + 49)
+                tmp = Mid(tmp, 1, 57) & " " & Mid(tmp, sdatLoc + 49)
                 w.WriteLine(tmp)
             Next
             w.Close()
