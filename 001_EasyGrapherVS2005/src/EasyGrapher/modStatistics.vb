@@ -20,7 +20,7 @@ Module modStatistics
             Debug.WriteLine(x.Message)
             Return
         End Try
-        Dim run_key As String
+        Dim var_name As String
 
         Dim measured_list As List(Of Double)
         Dim simulated_list As List(Of Double)
@@ -55,35 +55,35 @@ Module modStatistics
         ' This is rebuilt on every call, so earlier results are discarded.
         modData.g_Statistics_hash = New Dictionary(Of String, Dictionary(Of String, Double))
 
-        For Each run_key In CType(modData.g_Correlated_hash("order_list"), List(Of String))
+        For Each var_name In CType(modData.g_Correlated_hash("order_list"), List(Of String))
 
             ' Keeps the form responsive during the long Excel writes.
             System.Windows.Forms.Application.DoEvents()
 
-            If run_key = "compworksheet" Then Continue For
-            If run_key = "order_list" Then Continue For
+            If var_name = "compworksheet" Then Continue For
+            If var_name = "order_list" Then Continue For
 
 
             statistics_dict1 = New Dictionary(Of String, Double)
             measured_list = New List(Of Double)
             simulated_list = New List(Of Double)
 
-            ' Pairs from every checked run are pooled into one sample per run_key.
-            For Each row_number As String In frm8Select.chkRUNbox.CheckedItems
+            ' Pairs from every checked run are pooled into one sample per var_name.
+            For Each run_label As String In frm8Select.chkRUNbox.CheckedItems
 
-                Dim label_key = modData.g_inv_run_to_label(row_number).ToString()
+                Dim run_key = modData.g_inv_run_to_label(run_label).ToString()
 
                 ' Only labels present in both the measured and simulated data are used.
-                If modData.g_Empirical_hash(run_key).ContainsKey(label_key) And modData.g_Simulation_hash(run_key).Containskey(label_key) Then
+                If modData.g_Empirical_hash(var_name).ContainsKey(run_key) And modData.g_Simulation_hash(var_name).Containskey(run_key) Then
 
                     Try
 
                         ' One index reads both lists, so pairs stay aligned. A simulated list
                         ' shorter than the measured one throws into the Catch before that pair's
                         ' measured value is added.
-                        For q As Integer = 0 To CType(CType(CType(modData.g_Correlated_hash(run_key), Hashtable)(label_key), Hashtable)("measured_list"), List(Of Double)).Count - 1
-                            simulated_list.Add(CType(CType(CType(modData.g_Correlated_hash(run_key), Hashtable)(label_key), Hashtable)("simulated_list"), List(Of Double))(q))
-                            measured_list.Add(CType(CType(CType(modData.g_Correlated_hash(run_key), Hashtable)(label_key), Hashtable)("measured_list"), List(Of Double))(q))
+                        For q As Integer = 0 To CType(CType(CType(modData.g_Correlated_hash(var_name), Hashtable)(run_key), Hashtable)("measured_list"), List(Of Double)).Count - 1
+                            simulated_list.Add(CType(CType(CType(modData.g_Correlated_hash(var_name), Hashtable)(run_key), Hashtable)("simulated_list"), List(Of Double))(q))
+                            measured_list.Add(CType(CType(CType(modData.g_Correlated_hash(var_name), Hashtable)(run_key), Hashtable)("measured_list"), List(Of Double))(q))
                         Next
 
                     Catch x As Exception
@@ -93,7 +93,7 @@ Module modStatistics
                         If objDestinationWorkSheet.Name = "XYGraphData" Then
                             ' The number after the run label's fourth character is 1-based, while
                             ' the list index is 0-based.
-                            frm8Select.chkRUNbox.SetItemCheckState(CInt(label_key.Substring(4)) - 1, CheckState.Unchecked)
+                            frm8Select.chkRUNbox.SetItemCheckState(CInt(run_key.Substring(4)) - 1, CheckState.Unchecked)
                             ' Pooling stops for this run, but statistics are still computed from
                             ' the pairs already added.
                             Exit For
@@ -204,7 +204,7 @@ Module modStatistics
                 .Item("D") = D
             End With
 
-            modData.g_Statistics_hash(run_key) = statistics_dict1
+            modData.g_Statistics_hash(var_name) = statistics_dict1
 
             measured_list = Nothing
             simulated_list = Nothing
@@ -214,7 +214,7 @@ Module modStatistics
             temp_row = data_row
 
             objDestinationWorkSheet.Range(ToAlpha(counter) & CStr(temp_row - 1)).Value = "Statistics"
-            objDestinationWorkSheet.Range(ToAlpha(counter + 1) & CStr(temp_row - 1)).Value = run_key
+            objDestinationWorkSheet.Range(ToAlpha(counter + 1) & CStr(temp_row - 1)).Value = var_name
 
             rngTest = objDestinationWorkSheet.Range(ToAlpha(counter) & CStr(temp_row - 1) & ":" & ToAlpha(counter + 1) & CStr(temp_row - 1))
 
