@@ -52,38 +52,23 @@ Module modGraphics
     Sub Plot_CorrelatedDataOn(ByRef objDestinationWorkSheet As Worksheet)
 
         Dim objExcelChartObject As ChartObject
-        Dim objChart As Chart
         Dim objExcelSeries As Series
         Dim objExcelSeriesCollection As SeriesCollection
-        Dim objExcelAxis As Axis
         Dim objVerticalAxis As Axis
         Dim objHorizontalAxis As Axis
 
-        Dim r1 As String
-        Dim r2 As String
         Dim empirical_coords As String
         Dim simulated_coords As String
-        Dim cell_coords As String
-        Dim golden_ratio As Double = (1 + Math.Sqrt(5)) / 2
         Dim x_start As String
         Dim y_start As String
         Dim csx_end As String
         Dim csy_end As String
         Dim strNumber As String
-        Dim red As Integer
         Dim series_counter As Integer = 0
-        Dim row_index As Integer
-        Dim column_counter As Integer
-        Dim page_counter As Integer
         Dim header As String
-        Dim date_list As List(Of String) = New List(Of String)
         Dim objChartTitle As ChartTitle
 
-        Dim series_length As Integer = 8
 
-        Dim run_name As String
-
-        Dim objPreviousWorkSheet As Worksheet = g_Correlated_hash("compworksheet")
         Dim objPageSetup As PageSetup
 
         ' PageSetup works in points, hence the conversion from centimetres.
@@ -102,26 +87,17 @@ Module modGraphics
         Get_CoorelateData(g_objWorkBook, "XY-Graph-Data")
         PlaceStatsOn(g_objWorkBook.Worksheets("XY-Graph-Data"))
 
-        row_index = 1
-        column_counter = 1
-        r1 = ""
-        r2 = ""
 
         Dim ColorIndex As Integer
         Dim chart_counter As Integer = 1
         Dim row_counter As Integer = 1
         Dim row_page_offset As Integer = 0
 
-        Dim l_AnnotatePoints As Boolean = False
 
         Dim chkRUNbox As CheckedListBox
         chkRUNbox = frm8Select.getCheckBox()
 
-        Dim oldVarWidth As Integer
-        Dim xpos As Integer = 0
-        Dim ypos As Integer = 0
 
-        Dim uninversecdehash As Collection
         Dim objXYGraphDataWorkSheet As Worksheet
         objXYGraphDataWorkSheet = g_objExcel.Worksheets("XY-Graph-Data")
         Dim strConvert As String
@@ -154,7 +130,6 @@ Module modGraphics
                 simulated_coords = g_Correlated_hash(header)(g_inv_run_to_label(chkRUNbox.CheckedItems(k - 1).ToString()).ToString())("simulated_coords").ToString
                 empirical_coords = g_Correlated_hash(header)(g_inv_run_to_label(chkRUNbox.CheckedItems(k - 1).ToString()).ToString())("measured_coords").ToString
 
-                cell_coords = ""
                 csx_end = simulated_coords
                 csy_end = empirical_coords
                 If k = 1 Then
@@ -276,11 +251,11 @@ Module modGraphics
             ' axis maximum. It must also run before the chart is moved onto the sheet, while it is
             ' still the active chart, since a legend entry is deleted through ActiveChart. The
             ' legend is hidden only afterwards because that deletion needs it.
-            Plot_OneToOne(ChartObj, 1)
+            Plot_OneToOne(ChartObj, XlBorderWeight.xlHairline)
             ChartObj.HasLegend = False
-            objExcelAxis = ChartObj.Axes(XlAxisType.xlValue)
+            objVerticalAxis = ChartObj.Axes(XlAxisType.xlValue)
 
-            With objExcelAxis
+            With objVerticalAxis
 
                 .TickLabels.Font.Size = 8
                 .HasTitle = True
@@ -303,8 +278,8 @@ Module modGraphics
                 End With
 
             End With
-            objVerticalAxis = ChartObj.Axes(XlAxisType.xlCategory)
-            With objVerticalAxis
+            objHorizontalAxis = ChartObj.Axes(XlAxisType.xlCategory)
+            With objHorizontalAxis
 
                 .TickLabels.Font.Size = 8
                 .HasTitle = True
@@ -335,7 +310,7 @@ Module modGraphics
             With ChartObj.PlotArea
                 .Top = 1
                 .Width = ChartObj.ChartArea.Width
-                .Interior.ColorIndex = -4142
+                .Interior.ColorIndex = XlColorIndex.xlColorIndexNone
             End With
 
             With ChartObj.ChartArea
@@ -431,16 +406,11 @@ Module modGraphics
                 .PlotArea.Height = .ChartArea.Height - 12 - 10
 
             End With
-            column_counter = 1
-            row_index += 2
-            page_counter = 1
-            xpos = 0
         Next
 
         objDestinationWorkSheet.Activate()
         objDestinationWorkSheet.PageSetup.Zoom = 100
 
-        objPreviousWorkSheet = Nothing
 
         ' A sheet named "Measured" must exist. After both moves, the order is destination sheet,
         ' XY-Graph-Data, Measured.
@@ -515,7 +485,7 @@ Module modGraphics
                 End With
 
                 With .Interior
-                    .ColorIndex = -4142
+                    .ColorIndex = XlColorIndex.xlColorIndexNone
                 End With
 
             End With
@@ -548,7 +518,6 @@ Module modGraphics
         Dim objCurrentChart As Excel.Chart
         Dim objSeriesCollection As Excel.SeriesCollection
         Dim objVerticalAxis As Excel.Axis, objHorizontalAxis As Excel.Axis
-        Dim chartcounter As Integer
         Dim y_var As String, run_name As String
         Dim coord_x As String
         Dim coord_y As String
@@ -560,7 +529,6 @@ Module modGraphics
         ElseIf x_var = "Time" Then
             x_var = MakeLabel("DAS")
         End If
-        chartcounter = 9
 
         For Each y_label As String In chkVALUEbox.CheckedItems
 
@@ -649,7 +617,6 @@ Module modGraphics
                         If g_Empirical_hash(y_var).ContainsKey(run_name) Then
                             Plot_MeasuredPointsSeries(objSeriesCollection, x_var, y_var, run_name, run_name)
 
-                            chartcounter = 26
 
 
                         End If
@@ -681,7 +648,6 @@ Module modGraphics
                 End With
 
             End With
-            chartcounter = 9
 
 
             objHorizontalAxis = objCurrentChart.Axes(XlAxisType.xlCategory)
@@ -765,54 +731,50 @@ Module modGraphics
     Sub Plot_MeasuredPointsSeries(ByRef objSeriesCollection As Excel.SeriesCollection, ByVal x_var As String, ByVal header As String, ByVal run_name As String, ByVal color As String)
 
         Dim ColorIndex As Integer
-        Dim year As String
         Dim objcurrentseries As Excel.Series
 
         objcurrentseries = objSeriesCollection.NewSeries
 
 
-        Dim YearLabel As String = MakeLabel("DAS")
-        If x_var.Equals(YearLabel) Then
+        Dim DasLabel As String = MakeLabel("DAS")
+        If x_var.Equals(DasLabel) Then
 
             ' Only the DAS path sets this handler. Any later error jumps to L0, which deletes the
             ' series added above and returns. On the other path, errors reach the caller.
             On Error GoTo L0
 
-            Dim x_save As Range
-            Dim coords_si As String
+            Dim start_das As String
             Dim date_list As List(Of String)
             date_list = g_Empirical_hash(header)(run_name)("date_list")
 
             Dim DAS_list(date_list.Count) As Double
-            Dim jan1 As String
-            Dim date_test As String
+            Dim start_date As String
             Dim decadeYear As String
-            Dim currentmonth As String
-            Dim currentday As String
-            Dim add As String
-            ' With YEAR "1995" and DAY OF YEAR "120", jan1 is "1995120", currentmonth is "95" and
-            ' currentday is "120". This needs a four-digit year and a three-digit day.
-            jan1 = g_Simulation_hash("YEAR")(run_name)("value_list")(0) & g_Simulation_hash("DAY OF YEAR")(run_name)("value_list")(0)
-            coords_si = g_Simulation_hash(YearLabel)(run_name)("value_list")(0)
-            currentmonth = jan1.Substring(2, 2)
-            currentday = jan1.Substring(4, 3)
+            Dim start_yy As String
+            Dim start_doy As String
+            Dim measured_doy As String
+            ' With YEAR "1995" and DAY OF YEAR "120", start_date is "1995120", start_yy is "95" and
+            ' start_doy is "120". This needs a four-digit year and a three-digit day.
+            start_date = g_Simulation_hash("YEAR")(run_name)("value_list")(0) & g_Simulation_hash("DAY OF YEAR")(run_name)("value_list")(0)
+            start_das = g_Simulation_hash(DasLabel)(run_name)("value_list")(0)
+            start_yy = start_date.Substring(2, 2)
+            start_doy = start_date.Substring(4, 3)
             'For Measured and Predicted
             For j As Integer = 0 To date_list.Count - 1
-                date_test = date_list(j).Substring(0, 2)
                 ' "95130" gives "95" and "130"; "5130" gives "05" and "130".
                 If date_list(j).Length = 4 Then
                     decadeYear = "0" & date_list(j).Substring(0, 1)
-                    add = date_list(j).Substring(1, 3)
+                    measured_doy = date_list(j).Substring(1, 3)
 
                 Else
                     decadeYear = date_list(j).Substring(0, 2)
-                    add = date_list(j).Substring(2, 3)
+                    measured_doy = date_list(j).Substring(2, 3)
                 End If
 
 
                 ' Dates are read as YYDDD, or as YDDD when the leading zero of the year was
                 ' dropped.
-                DAS_list(j) = ((Val(decadeYear) - Val(currentmonth)) Mod 100) * 365 + (Val(add) - Val(currentday)) + Val(coords_si)
+                DAS_list(j) = ((Val(decadeYear) - Val(start_yy)) Mod 100) * 365 + (Val(measured_doy) - Val(start_doy)) + Val(start_das)
 
             Next
             objcurrentseries.XValues = DAS_list
@@ -826,9 +788,7 @@ Module modGraphics
 
         objcurrentseries.Values = g_objWorkBook.Sheets("Measured").Range(y_coords)
 
-        Dim data_range As Excel.Range
 
-        data_range = g_objWorkBook.Sheets("Measured").Range(y_coords)
         objcurrentseries.Name = header
         Dim int_color As Integer = CInt(Regex.Match(color, "\d+", RegexOptions.Compiled).Value)
 
@@ -860,12 +820,10 @@ L0:
 
         ' This copies every chart sheet, from the last to the first, onto the destination sheet.
         ' Each copy is shrunk to about 42% width and 60% height and laid out three per row.
-        Dim first_sheet_width, incorrect_height As Integer
         Dim objCurrentChart As Excel.Chart
         Dim objCurrentSeries As Excel.Series
         Dim objSeriesCollection As Excel.SeriesCollection
-        Dim objVerticalAxis As Excel.Axis, objHorizontalAxis As Excel.Axis
-        Dim chartprevious, chartsecond As Integer
+        Dim ChartObjectCount, ShapeCount As Integer
         Dim objRange As Range
 
         'This function copies the charts onto a single sheet and arranges the charts
@@ -873,7 +831,6 @@ L0:
 
 
         objDestinationWorkSheet.PageSetup.Zoom = 50
-        Dim chartcounter As Integer = 1
         Dim columnwidth As Integer = 1
         Dim banner = 0
         For i As Integer = g_objExcel.Charts.Count To 1 Step -1
@@ -886,23 +843,21 @@ L0:
             objCurrentChart.ChartArea.Copy()
             objDestinationWorkSheet.Paste()
 
-            chartsecond = objDestinationWorkSheet.Shapes.Count
-            objDestinationWorkSheet.Shapes.Item(chartsecond).ScaleWidth(0.4186, Microsoft.Office.Core.MsoTriState.msoFalse, Microsoft.Office.Core.MsoScaleFrom.msoScaleFromBottomRight)
-            objDestinationWorkSheet.Shapes.Item(chartsecond).ScaleHeight(0.6048, Microsoft.Office.Core.MsoTriState.msoFalse, Microsoft.Office.Core.MsoScaleFrom.msoScaleFromBottomRight)
+            ShapeCount = objDestinationWorkSheet.Shapes.Count
+            objDestinationWorkSheet.Shapes.Item(ShapeCount).ScaleWidth(0.4186, Microsoft.Office.Core.MsoTriState.msoFalse, Microsoft.Office.Core.MsoScaleFrom.msoScaleFromBottomRight)
+            objDestinationWorkSheet.Shapes.Item(ShapeCount).ScaleHeight(0.6048, Microsoft.Office.Core.MsoTriState.msoFalse, Microsoft.Office.Core.MsoScaleFrom.msoScaleFromBottomRight)
             ' columnwidth and banner stay 1 and 0, so Top is 1 + row × (height + 6), with row (n -
             ' 1) \ 3 and column (n - 1) Mod 3; the fourth copy starts the second row. The
             ' destination must start with no shapes.
-            objDestinationWorkSheet.Shapes.Item(chartsecond).Top = columnwidth - banner + ((chartsecond - 1) \ 3) * (objDestinationWorkSheet.Shapes.Item(chartsecond).Height + 6)
-            objDestinationWorkSheet.Shapes.Item(chartsecond).Left = 1 + (((chartsecond - 1) Mod 3) * (objDestinationWorkSheet.Shapes.Item(chartsecond).Width + 6))
-            chartcounter += 1
+            objDestinationWorkSheet.Shapes.Item(ShapeCount).Top = columnwidth - banner + ((ShapeCount - 1) \ 3) * (objDestinationWorkSheet.Shapes.Item(ShapeCount).Height + 6)
+            objDestinationWorkSheet.Shapes.Item(ShapeCount).Left = 1 + (((ShapeCount - 1) Mod 3) * (objDestinationWorkSheet.Shapes.Item(ShapeCount).Width + 6))
 
-            chartprevious = objDestinationWorkSheet.ChartObjects.Count
+            ChartObjectCount = objDestinationWorkSheet.ChartObjects.Count
             Dim objExcelChartObject As ChartObject
 
             Dim objChart As Chart
-            objExcelChartObject = objDestinationWorkSheet.ChartObjects(chartprevious)
+            objExcelChartObject = objDestinationWorkSheet.ChartObjects(ChartObjectCount)
             objChart = objExcelChartObject.Chart
-            Dim objChartTitle As ChartTitle
             objSeriesCollection = objChart.SeriesCollection
             Dim counts As Integer = objSeriesCollection.Count
 
@@ -981,7 +936,7 @@ L0:
                 End With
 
                 With .PlotArea
-                    .Interior.ColorIndex = -4142
+                    .Interior.ColorIndex = XlColorIndex.xlColorIndexNone
                     .Border.ColorIndex = 15
                     .Top = 1
                     If CInt(g_objExcel.Version) > 11 Then
@@ -1086,8 +1041,6 @@ L0:
         objRange.Select()
         g_objExcel.Windows(1).DisplayGridlines = True
 
-        objVerticalAxis = Nothing
-        objHorizontalAxis = Nothing
         objCurrentChart = Nothing
         objCurrentSeries = Nothing
         objSeriesCollection = Nothing
@@ -1154,7 +1107,7 @@ L0:
                 End With
 
                 With .Interior
-                    .ColorIndex = -4142
+                    .ColorIndex = XlColorIndex.xlColorIndexNone
                 End With
 
             End With
