@@ -1,9 +1,0 @@
-Partial Class fGencalc
-    Inherits System.Windows.Forms.Form
-
-#Region " Windows Form Designer generated code "
-
-#End Region
-
-
-End Class

@@ -1,3 +1,0 @@
-Partial Friend Class fGencalc
-	Inherits System.Windows.Forms.Form
-End Class
