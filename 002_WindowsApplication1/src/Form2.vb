@@ -39,7 +39,7 @@ Public Class Form2
             ' List index 0 maps to Exp(1).
             Edit = Ieditor & Exp(ListBox1.SelectedIndex + 1)
             ' Waits until the editor closes.
-            Response = Shell(Edit, 1, True)
+            Response = Shell(Edit, AppWinStyle.NormalFocus, True)
             Editopen = "N"
         Else
             MsgBoxText = _
@@ -55,7 +55,7 @@ Public Class Form2
             Lenx = Len(Trim(Exp(ListBox1.SelectedIndex + 1)))
             ' The data file is the trimmed name with its last character replaced by "A".
             Edit = Ieditor & Mid$(Exp(ListBox1.SelectedIndex + 1), 1, Lenx - 1) & "A"
-            Response = Shell(Edit, 1, True)
+            Response = Shell(Edit, AppWinStyle.NormalFocus, True)
             Editopen = "N"
         Else
             MsgBoxText = "You must first highlight one of the experiments. " & _
@@ -66,7 +66,7 @@ Public Class Form2
 
     Private Sub miAbout_Click(ByVal sender As Object, ByVal e As System.EventArgs)
         Edit = Ieditor & Appdir & "\EXPLIST.ABT"
-        Response = Shell(Edit, 1, True)
+        Response = Shell(Edit, AppWinStyle.NormalFocus, True)
     End Sub
 
     Private Sub ListBox1_SelectedIndexChanged(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles ListBox1.SelectedIndexChanged

@@ -124,8 +124,7 @@ Partial Module Module1
             If Namecheck <> "Y" Then
                 If MsgBxControl = "Y" Then
                     MsgBoxText = "The cultivar name in the CUL file is different to that in the experiment/treatment (batch) file! Cul file = " & LTrim(RTrim(Mid(Cul, 8, 16))) & "  Batch file = " & LTrim(RTrim(Mid(Cultivar, 1, 16))) & "  If you suspect that the same code has been assigned to two different cultivars, do not continue but exit and eliminate the dual assignment.  Continue?"
-                    ' Style 4 gives Yes/No buttons.
-                    MMSB = MsgBox(MsgBoxText, 4, "Gencalc2")
+                    MMSB = MsgBox(MsgBoxText, MsgBoxStyle.YesNo, "Gencalc2")
                 End If
                 ' When MsgBxControl is not "Y", MMSB stays empty, never equals vbNo, and the run
                 ' continues with only a log entry.

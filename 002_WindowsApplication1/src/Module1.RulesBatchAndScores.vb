@@ -45,7 +45,7 @@ Partial Module Module1
                 If EOF(20) Then
                     PrintLine(11, "   Rules for crop_model (" & Model & ") not found in " & Gcrules)
                     MsgBoxText = "Rules for crop_model (" & Model & ") not found in " & Gcrules & " Please check."
-                    MsgBox(MsgBoxText, 64, "Gencalc2")
+                    MsgBox(MsgBoxText, MsgBoxStyle.Information, "Gencalc2")
                     PrintLine(11, "   Closing file 20 " + Gcrules)
                     FileClose(20)
                     Exit Sub

@@ -36,7 +36,7 @@ Partial Friend Class fGencalc
                 ' Ieditor and the file name are joined with no separator, so Ieditor must already end
                 ' with whatever divides the command from its argument.
                 Edit = Ieditor + Genfile
-                Response = Shell(Edit, 1)
+                Response = Shell(Edit, AppWinStyle.NormalFocus)
 
                 PrintLine(11, "  Loading of CULTIVAR file completed.")
                 FileClose(11)

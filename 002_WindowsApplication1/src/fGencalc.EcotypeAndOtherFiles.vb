@@ -22,8 +22,7 @@ Partial Class fGencalc
                 PrintLine(11, "   Closing file 30 " & Ecofileb)
                 FileClose(30)
                 MsgBoxText = Ecofileb & " not present"
-                ' 64 is the information-icon style.
-                MsgBox(MsgBoxText, 64, "Gencalc2")
+                MsgBox(MsgBoxText, MsgBoxStyle.Information, "Gencalc2")
                 PrintLine(11, "  Attempt to load BACKUP ECOTYPE file completed.")
                 FileClose(11)
             Else
@@ -61,7 +60,7 @@ Partial Class fGencalc
                 PrintLine(11, "   Closing file 30 " & Ecfile)
                 FileClose(30)
                 MsgBoxText = Ecfile & " not present"
-                MsgBox(MsgBoxText, 64, "Gencalc2")
+                MsgBox(MsgBoxText, MsgBoxStyle.Information, "Gencalc2")
                 PrintLine(11, "  Loading of WORKING ECOTYPE file completed")
                 FileClose(11)
             Else
@@ -92,7 +91,7 @@ Partial Class fGencalc
                 PrintLine(11, "   Closing file 30 " & Spfile)
                 FileClose(30)
                 MsgBoxText = Spfile & " not present"
-                MsgBox(MsgBoxText, 64, "Gencalc2")
+                MsgBox(MsgBoxText, MsgBoxStyle.Information, "Gencalc2")
                 PrintLine(11, "  Attempt to load SPECIES file completed.")
                 FileClose(11)
             Else
@@ -128,7 +127,7 @@ Partial Class fGencalc
                 PrintLine(11, "   Closing file 30 " & Cdedetfile)
                 FileClose(30)
                 MsgBoxText = Cdedetfile & " not present"
-                MsgBox(MsgBoxText, 64, "Gencalc2")
+                MsgBox(MsgBoxText, MsgBoxStyle.Information, "Gencalc2")
                 PrintLine(11, "  Attempt to load DETAILS.CDE file completed.")
                 FileClose(11)
             Else
@@ -160,7 +159,7 @@ Partial Class fGencalc
                 PrintLine(11, "    Closing file 30 " & Cdedirfile)
                 FileClose(30)
                 MsgBoxText = Cdedirfile & " not present"
-                MsgBox(MsgBoxText, 64, "Gencalc2")
+                MsgBox(MsgBoxText, MsgBoxStyle.Information, "Gencalc2")
                 PrintLine(11, "  Attempt to load DATA.CDE file completed.")
                 FileClose(11)
             Else
@@ -193,7 +192,7 @@ Partial Class fGencalc
                 PrintLine(11, "   Closing file 30 " & Ecofilec)
                 FileClose(30)
                 MsgBoxText = Ecofilec & " not present"
-                MsgBox(MsgBoxText, 64, "Gencalc2")
+                MsgBox(MsgBoxText, MsgBoxStyle.Information, "Gencalc2")
                 PrintLine(11, "  Atempt to load ECOTYPE OPTIONS file completed.")
                 FileClose(11)
             Else
@@ -235,7 +234,7 @@ Partial Class fGencalc
                 PrintLine(11, "   Closing file 30 " & Abtfile)
                 FileClose(30)
                 MsgBoxText = Abtfile & " not present"
-                MsgBox(MsgBoxText, 64, "Gencalc2")
+                MsgBox(MsgBoxText, MsgBoxStyle.Information, "Gencalc2")
                 PrintLine(11, "  Attempt to load the ABOUT file completed.")
                 FileClose(11)
             Else
@@ -280,7 +279,7 @@ Partial Class fGencalc
                 PrintLine(11, "   Closing file 30 " & GENCALC2RDE)
                 FileClose(30)
                 MsgBoxText = GENCALC2RDE & " not present"
-                MsgBox(MsgBoxText, 64, "Gencalc2")
+                MsgBox(MsgBoxText, MsgBoxStyle.Information, "Gencalc2")
                 PrintLine(11, "  Attempt to load DETAILS RESULTS file completed.")
                 FileClose(11)
             Else

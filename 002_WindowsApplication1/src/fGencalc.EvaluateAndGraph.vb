@@ -22,8 +22,7 @@ Partial Friend Class fGencalc
                 PrintLine(11, "   Closing file 30 Warning.out")
                 FileClose(30)
                 MsgBoxText = "Warning.out not present"
-                ' Style 64 is MsgBoxStyle.Information.
-                MsgBox(MsgBoxText, 64, "Gencalc2")
+                MsgBox(MsgBoxText, MsgBoxStyle.Information, "Gencalc2")
                 PrintLine(11, "  Attempt to load WARNING.OUT file completed.")
                 FileClose(11)
                 Exit Sub
@@ -34,8 +33,8 @@ Partial Friend Class fGencalc
             ' the command line needs before the file name.
             Edit = Ieditor & "Warning.out"
             ' Shell returns as soon as the program starts, so the log records completion while the
-            ' editor is still open. The style value 1 gives a normal window with focus.
-            Response = Shell(Edit, 1)
+            ' editor is still open.
+            Response = Shell(Edit, AppWinStyle.NormalFocus)
             PrintLine(11, "  Loading of WARNING.OUT file completed.")
             FileClose(11)
         Finally
@@ -61,7 +60,7 @@ Partial Friend Class fGencalc
                 PrintLine(11, "   Closing file 30 Evaluate(Old).out")
                 FileClose(30)
                 MsgBoxText = "Evaluate(Old).out not present"
-                MsgBox(MsgBoxText, 64, "Gencalc2")
+                MsgBox(MsgBoxText, MsgBoxStyle.Information, "Gencalc2")
                 PrintLine(11, "  Loading of EVALUATE(OLD).OUT file completed")
                 FileClose(11)
                 Exit Sub
@@ -69,7 +68,7 @@ Partial Friend Class fGencalc
             PrintLine(11, "   Closing file 30 Evaluate(Old).out")
             FileClose(30)
             Edit = Ieditor & "Evaluate(Old).out"
-            Response = Shell(Edit, 1)
+            Response = Shell(Edit, AppWinStyle.NormalFocus)
             PrintLine(11, "  Loading of EVALUATE(OLD).OUT file completed.")
             FileClose(11)
         Finally
@@ -91,7 +90,7 @@ Partial Friend Class fGencalc
                 PrintLine(11, "   Closing file 30 Evaluate.out")
                 FileClose(30)
                 MsgBoxText = "Evaluate.out not present"
-                MsgBox(MsgBoxText, 64, "Gencalc2")
+                MsgBox(MsgBoxText, MsgBoxStyle.Information, "Gencalc2")
                 PrintLine(11, "  Attempt to load EVALUATE.OUT file from check or final run completed")
                 FileClose(11)
                 Exit Sub
@@ -99,7 +98,7 @@ Partial Friend Class fGencalc
             PrintLine(11, "   Closing file 30 Evaluate.out")
             FileClose(30)
             Edit = Ieditor & "Evaluate.out"
-            Response = Shell(Edit, 1)
+            Response = Shell(Edit, AppWinStyle.NormalFocus)
             PrintLine(11, "  Loading of EVALUATE.OUT file from check or final run completed.")
             FileClose(11)
         Finally
@@ -122,7 +121,7 @@ Partial Friend Class fGencalc
             If Len(Graph) < 5 Then
                 PrintLine(11, "   No GRAPHING program present")
                 MsgBoxText = "Graphing program not present present"
-                MsgBox(MsgBoxText, 64, "Gencalc2")
+                MsgBox(MsgBoxText, MsgBoxStyle.Information, "Gencalc2")
                 PrintLine(11, "  Attempt at plotting completed")
                 FileClose(11)
                 Exit Sub
@@ -137,7 +136,7 @@ Partial Friend Class fGencalc
                 PrintLine(11, "   Closing file 30 Evaluate(Old).out")
                 FileClose(30)
                 MsgBoxText = "Evaluate(Old).out not present"
-                MsgBox(MsgBoxText, 64, "Gencalc2")
+                MsgBox(MsgBoxText, MsgBoxStyle.Information, "Gencalc2")
                 PrintLine(11, "  Attempt to load plotting completed.")
                 FileClose(11)
                 Exit Sub
@@ -149,7 +148,7 @@ Partial Friend Class fGencalc
             ' log.
             PrintLine(11, "   Command and arguments:")
             PrintLine(11, "   " & Edit)
-            Response = Shell(Edit, 1)
+            Response = Shell(Edit, AppWinStyle.NormalFocus)
             PrintLine(11, "  Loading plotting programme completed.")
             FileClose(11)
         Finally
@@ -166,7 +165,7 @@ Partial Friend Class fGencalc
             If Len(Graph) < 5 Then
                 PrintLine(11, "   No GRAPHING program present")
                 MsgBoxText = "Graphing program not present present"
-                MsgBox(MsgBoxText, 64, "Gencalc2")
+                MsgBox(MsgBoxText, MsgBoxStyle.Information, "Gencalc2")
                 PrintLine(11, "  Attempt to load plotting program completed.")
                 FileClose(11)
                 Exit Sub
@@ -181,7 +180,7 @@ Partial Friend Class fGencalc
                 PrintLine(11, "   Closing file 30 Evaluate.out")
                 FileClose(30)
                 MsgBoxText = "Evaluate.out not present"
-                MsgBox(MsgBoxText, 64, "Gencalc2")
+                MsgBox(MsgBoxText, MsgBoxStyle.Information, "Gencalc2")
                 PrintLine(11, "  Attempt to load plotting programme completed.")
                 FileClose(11)
                 Exit Sub
@@ -191,7 +190,7 @@ Partial Friend Class fGencalc
             Edit = Graph & Graphcfgev
             PrintLine(11, "   Command and arguments:")
             PrintLine(11, "   " & Edit)
-            Response = Shell(Edit, 1)
+            Response = Shell(Edit, AppWinStyle.NormalFocus)
             PrintLine(11, "  Loading of plotting programme completed")
             FileClose(11)
         Finally

@@ -33,8 +33,8 @@ Partial Friend Class fGencalc
                 FileClose(30)
                 Edit = Ieditor & Gcrules
                 ' Shell starts the editor and returns at once, so the log line below records the
-                ' launch, not the end of editing. Window style 1 shows the editor normally with focus.
-                Response = Shell(Edit, 1)
+                ' launch, not the end of editing.
+                Response = Shell(Edit, AppWinStyle.NormalFocus)
                 PrintLine(11, "  Loading of RULES file into editor completed.")
                 FileClose(11)
             End If
@@ -77,7 +77,7 @@ Partial Friend Class fGencalc
                 PrintLine(11, "   Closing file 30 " & Cfgdirfile)
                 FileClose(30)
                 Edit = Ieditor & Cfgdirfile
-                Response = Shell(Edit, 1)
+                Response = Shell(Edit, AppWinStyle.NormalFocus)
                 PrintLine(11, "  Loading of CONFIGURATION file completed.")
                 FileClose(11)
             End If
@@ -111,7 +111,7 @@ Partial Friend Class fGencalc
                 PrintLine(11, "   Closing file 30 " & GENCALC2RCM)
                 FileClose(30)
                 Edit = Ieditor & GENCALC2RCM
-                Response = Shell(Edit, 1)
+                Response = Shell(Edit, AppWinStyle.NormalFocus)
                 PrintLine(11, "  Loading of RESULTS COMPARISON file completed")
                 FileClose(11)
             End If
@@ -128,7 +128,7 @@ Partial Friend Class fGencalc
             ' The editor opens without the existence check the other commands make. Shell waits until
             ' the editor closes, so the read below sees the file as the user left it.
             Edit = Ieditor & Genfile
-            Response = Shell(Edit, 1, True)
+            Response = Shell(Edit, AppWinStyle.NormalFocus, True)
 
             PrintLine(11, "  ")
             PrintLine(11, "  Cultivar coefficient file edited")
@@ -213,7 +213,7 @@ Partial Friend Class fGencalc
                 PrintLine(11, "   Closing file 30 " & Genfileb)
                 FileClose(30)
                 Edit = Ieditor & Genfileb
-                Response = Shell(Edit, 1)
+                Response = Shell(Edit, AppWinStyle.NormalFocus)
                 PrintLine(11, "  Loading of BACKUP CULTIVAR file completed.")
                 FileClose(11)
             End If
@@ -245,7 +245,7 @@ Partial Friend Class fGencalc
                 PrintLine(11, "   Closing file 30 " & File(1))
                 FileClose(30)
                 Edit = Ieditor & File(1)
-                Response = Shell(Edit, 1)
+                Response = Shell(Edit, AppWinStyle.NormalFocus)
                 PrintLine(11, "  Loading of BATCH file completed.")
                 FileClose(11)
             End If
@@ -277,7 +277,7 @@ Partial Friend Class fGencalc
                 PrintLine(11, "   Closing file 30 " & Ctrdirfile)
                 FileClose(30)
                 Edit = Ieditor & Ctrdirfile
-                Response = Shell(Edit, 1)
+                Response = Shell(Edit, AppWinStyle.NormalFocus)
                 PrintLine(11, "  Loading of CONTROL file completed.")
                 FileClose(11)
             End If
@@ -310,7 +310,7 @@ Partial Friend Class fGencalc
                 PrintLine(11, "   Closing file 12 " & Gcfile)
                 FileClose(12)
                 Edit = Ieditor & Gcfile
-                Response = Shell(Edit, 1)
+                Response = Shell(Edit, AppWinStyle.NormalFocus)
                 PrintLine(11, "  Loading of WORKING CULTIVAR file completed")
                 FileClose(11)
             End If

@@ -209,7 +209,7 @@ Partial Friend Class fGencalc
         ' ecotype count is zero or negative.
         If Loopnumtotsum * Xfilenum * Econum <= 0 Then
             MsgBoxText = "The run number required is zero! Maybe the rules for the crop were not found. Please check."
-            MsgBox(MsgBoxText, 64, "Gencalc2")
+            MsgBox(MsgBoxText, MsgBoxStyle.Information, "Gencalc2")
             PrintLine(11, "   Tried to RUN but required run number = 0!")
             PrintLine(11, "  CALIBRATION runs aborted.")
             FileClose(11)
@@ -220,7 +220,7 @@ Partial Friend Class fGencalc
         ' still go on with zero runs.
         If Val(tbxRuns.Text) <= 0 Then
             MsgBoxText = "The run number required is zero! Nothing has changed since the last set. Continue regardless?"
-            Response = MsgBox(MsgBoxText, 4, "Gencalc2")
+            Response = MsgBox(MsgBoxText, MsgBoxStyle.YesNo, "Gencalc2")
             If Response = MsgBoxResult.No Then
                 PrintLine(11, "   Run activated but nothing changed since the previous set of runs! Run request countermanded by user.")
                 PrintLine(11, "  CALIBRATION runs aborted.")
@@ -234,13 +234,13 @@ Partial Friend Class fGencalc
         ' refused before any run.
         If Xfilenumtot > 999 Then
             MsgBoxText = "The 'list' (batch) file contains more than 999 combinations! Gencalc2 is only set-up to analyze up to 999 lines in the model Evaluate.out file. Please edit the 'list' file and reduce the number of combinations to 999 or less."
-            MsgBox(MsgBoxText, 64, "Gencalc2")
+            MsgBox(MsgBoxText, MsgBoxStyle.Information, "Gencalc2")
             PrintLine(11, "   Tried to RUN but batch file has too many experiment/treatment combinations")
             PrintLine(11, "  CALIBRATION runs aborted.")
             FileClose(11)
         ElseIf Culmissing = "Y" Or Ecomissing = "Y" Then
             MsgBoxText = "Cultivar and/or ecotype file(s) not yet corrected and/or checked. Please make corrections and then activate the CHECK menu item before attempting to RUN!"
-            MsgBox(MsgBoxText, 64, "Gencalc2")
+            MsgBox(MsgBoxText, MsgBoxStyle.Information, "Gencalc2")
             PrintLine(11, "   Tried to RUN but CULMISSING and/or ECOMISSING flag still set to Y!")
             PrintLine(11, "  CALIBRATION runs aborted.")
             FileClose(11)
@@ -248,7 +248,7 @@ Partial Friend Class fGencalc
             ' A coefficient string shorter than 5 characters after trimming counts as missing.
             If Len(Trim(Gcoeffstr)) < 5 Then
                 MsgBoxText = "Coefficients not found for cultivar " & Culcode & ("  Please press OK to return to the main screen, then correct the CULTIVAR file.")
-                MsgBox(MsgBoxText, 64, "Gencalc2")
+                MsgBox(MsgBoxText, MsgBoxStyle.Information, "Gencalc2")
                 PrintLine(11, "   Coefficients not found for cultivar " & Culcode)
                 PrintLine(11, "  CALIBRATION runs aborted.")
                 FileClose(11)
@@ -259,14 +259,14 @@ Partial Friend Class fGencalc
                 ' have passed.
                 If Not myFile.Exists Then
                     MsgBoxText = "Model not found! Please check the configuration file"
-                    MsgBox(MsgBoxText, 64, "Gencalc2")
+                    MsgBox(MsgBoxText, MsgBoxStyle.Information, "Gencalc2")
                     PrintLine(11, "   Simulator not found! Need to check configuration!   ")
                     PrintLine(11, "  CALIBRATION runs aborted.")
                     FileClose(11)
                 Else
                     If Len(LTrim(RTrim(Gcoeffstr))) < 5 Then
                         MsgBoxText = "No coefficient string! Something wrong with the cultivar file. Please check"
-                        MsgBox(MsgBoxText, 64, "Gencalc2")
+                        MsgBox(MsgBoxText, MsgBoxStyle.Information, "Gencalc2")
                         PrintLine(11, "   No coefficient string! Something wrong with cultivar file.")
                         PrintLine(11, "  CALIBRATION runs aborted.")
                         FileClose(11)
@@ -280,7 +280,7 @@ Partial Friend Class fGencalc
                             If LTrim(RTrim(Mid$(Cultivar, 1, 16))) <> LTrim(RTrim(Mid$(Gcoeffstr, 8, 16))) Then
                                 If MsgBxControl = "Y" Then
                                     MsgBoxText = "The cultivar name in the CUL file is different to that in the experiment/treatment (batch) file! Cul file = " & LTrim(RTrim(Mid$(Cul, 8, 16))) & "  Batch file = " & LTrim(RTrim(Mid$(Cultivar, 1, 16))) & "  If you suspect that the same code has been assigned to two different cultivars, do not continue but exit and eliminate the dual assignment.  Continue?"
-                                    Response = MsgBox(MsgBoxText, 4, "Gencalc2")
+                                    Response = MsgBox(MsgBoxText, MsgBoxStyle.YesNo, "Gencalc2")
                                 End If
                                 ' With message boxes off nothing is asked, and the run goes on as in Gencheck.
                                 If MsgBxControl = "Y" And Response = MsgBoxResult.No Then
@@ -320,7 +320,7 @@ Partial Friend Class fGencalc
                             If MxminControl = "Y" Then
                                 If MsgBxControl = "Y" Then
                                     MsgBoxText = "Maxima and minima coefficient values not found although the MxMin switch is set to Y! Will re-set the switch to N. "
-                                    MsgBox(MsgBoxText, 64, "Gencalc2")
+                                    MsgBox(MsgBoxText, MsgBoxStyle.Information, "Gencalc2")
                                 End If
                             End If
                             MxminControl = "N"
@@ -330,7 +330,7 @@ Partial Friend Class fGencalc
                         ' confirmation.
                         If MsgBxControl = "Y" Then
                             MsgBoxText = "Will now attempt to run all simulations and then, when all runs have been completed, will prepare a 'comparison' file in which the errors obtained when running with the original coefficients are compared with those obtained when using the best new coefficients. If you wish to proceed, please press YES and then wait until the next message appears. Otherwise press NO."
-                            Response = MsgBox(MsgBoxText, 4, "Gencalc2")
+                            Response = MsgBox(MsgBoxText, MsgBoxStyle.YesNo, "Gencalc2")
                             ' Declining closes the log and leaves without running or touching the
                             ' result menus.
                             If Response = MsgBoxResult.No Then
