@@ -109,7 +109,7 @@ Partial Friend Class fGencalc
             ' and goes straight to the exit path, which closes the form.
             Kill(Gcrules)
             'The next statement is to overcome an apparent bug in windows 7! Delete next line if problem serious
-            GoTo Label1
+            GoTo Closeform
             'end of 'bug delete'
         End If
 
@@ -149,7 +149,7 @@ Partial Friend Class fGencalc
         ' A missing batch file ends start-up through the exit path, which also offers the log.
         If Batchfilemissing = "Y" Then
             PrintLine(11, "   No batch file found! Must exit. Please check.")
-            GoTo Label1
+            GoTo Closeform
         End If
         PrintLine(11, "   Returned from initialization subroutine.")
 
@@ -488,8 +488,8 @@ Partial Friend Class fGencalc
 
         Errorposition = "Main_7"
         PrintLine(11, "  INITIALIZATION completed.")
-        GoTo Label2
-' Errors fall through into Label1, so every failure ends by closing all files, offering the log
+        GoTo Loadcompleted
+' Errors fall through into Closeform, so every failure ends by closing all files, offering the log
 ' and closing the form.
 ErrHandler:
         ' A message already set in Ieditormessage is shown in place of the generic one.
@@ -500,7 +500,7 @@ ErrHandler:
         End If
         MsgBox(MsgBoxText, MsgBoxStyle.Information, "Gencalc2")
 
-Label1:
+Closeform:
         FileClose()
         ' The log is offered only when both the editor command and the log name are set.
         If Len(Trim(Ieditor)) > 4 And Len(Trim(Genlogfile)) > 4 Then
@@ -518,7 +518,7 @@ Label1:
         Me.Close()
 
 ' Only a successful start-up reaches here, and it closes just the log.
-Label2:
+Loadcompleted:
         FileClose(11)
     End Sub
 
