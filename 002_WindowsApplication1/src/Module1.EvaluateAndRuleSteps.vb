@@ -98,15 +98,15 @@ Partial Module Module1
             If Buffcount > 0 Then
 ' Blank lines (two characters or fewer once trimmed), "*" and "!" comment lines and later "@"
 ' header lines are skipped without counting as rows.
-l64_1:          If EOF(2) Then Exit Do
+Nextrow:        If EOF(2) Then Exit Do
                 Buffer = LineInput(2) & "  "
                 Trimbuffer = LTrim(Buffer)
                 Trimbuffer = RTrim(Trimbuffer)
                 Lenout = Len(Trimbuffer)
-                If Lenout <= 2 Then GoTo l64_1
-                If Mid(Trimbuffer, 1, 1) = "*" Then GoTo l64_1
-                If Mid(Trimbuffer, 1, 1) = "!" Then GoTo l64_1
-                If Mid(Trimbuffer, 1, 1) = "@" Then GoTo l64_1
+                If Lenout <= 2 Then GoTo Nextrow
+                If Mid(Trimbuffer, 1, 1) = "*" Then GoTo Nextrow
+                If Mid(Trimbuffer, 1, 1) = "!" Then GoTo Nextrow
+                If Mid(Trimbuffer, 1, 1) = "@" Then GoTo Nextrow
                 ' Extra padding lets the column scan and Datanumstring read beyond the last field.
                 Buffer = Buffer & "    "
                 Lenout = Len(Buffer)
