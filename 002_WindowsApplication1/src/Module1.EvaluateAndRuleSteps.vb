@@ -7,9 +7,6 @@ Partial Module Module1
         Dim Headnum
         Dim Foundout As String
         Dim Lenout
-        Dim Buffelse
-        Dim Headend
-        Dim Headstart
         Dim Buffer As String
         Dim Trimbuffer As String
         Dim p
@@ -219,12 +216,10 @@ Nextrow:        If EOF(2) Then Exit Do
     Public Sub Rulenumfindinline()
         Dim Nextcoeff As String = "N"
         Dim Startnum As String = "N"
-        Dim Startstep As String
         ' Two trailing spaces ensure the last loop count ends at a space and gets stored.
         rules = rules & "  "
         Dim Stepexist
         Dim j
-        Dim Loopfound
         Dim Comma As String
         Dim Next2comma
         Dim Next2starta As String

@@ -2,7 +2,7 @@ Partial Module Module1
 
     Public Sub Datanumstring(ByVal Dataline, ByVal datanum)
 
-        Dim datasia, datastart, dataend, spacenum, i
+        Dim datastart, dataend, spacenum, i
 
         spacenum = 0
         datastart = Nothing

@@ -5,7 +5,7 @@ Partial Module Module1
     ''' sortnum. Passes repeat until one makes no swap. Val reads text with no leading number as 0.
     ''' </summary>
     Public Sub bubblesort(ByRef Arraymin() As Object, ByRef arraynum As Object, ByRef sortnum As Object)
-        Static i, j, k As Object
+        Static i, k As Object
         Static Temp As String
         Temp = " "
         Do
@@ -141,9 +141,8 @@ CommentCheck:
 
 
     Sub Trnumfind()
-        Dim j, l, m, k As Object
+        Dim l, m, k As Object
         Dim u As String
-        Dim Temp As String
         If LogWrite = "Y" Then
             PrintLine(11, "   Opening file 10 " + File(1))
         End If
