@@ -9,7 +9,7 @@ Partial Module Module1
     ''' Genlogfile.
     ''' </summary>
     Public Sub Gencheck()
-        Dim MMSB
+        Dim Answer
 
         FileOpen(11, Genlogfile, OpenMode.Append)
         Checkentrynum = Checkentrynum + 1
@@ -124,11 +124,11 @@ Partial Module Module1
             If Namecheck <> "Y" Then
                 If MsgBxControl = "Y" Then
                     MsgBoxText = "The cultivar name in the CUL file is different to that in the experiment/treatment (batch) file! Cul file = " & LTrim(RTrim(Mid(Cul, 8, 16))) & "  Batch file = " & LTrim(RTrim(Mid(Cultivar, 1, 16))) & "  If you suspect that the same code has been assigned to two different cultivars, do not continue but exit and eliminate the dual assignment.  Continue?"
-                    MMSB = MsgBox(MsgBoxText, MsgBoxStyle.YesNo, "Gencalc2")
+                    Answer = MsgBox(MsgBoxText, MsgBoxStyle.YesNo, "Gencalc2")
                 End If
-                ' When MsgBxControl is not "Y", MMSB stays empty, never equals vbNo, and the run
+                ' When MsgBxControl is not "Y", Answer stays empty, never equals vbNo, and the run
                 ' continues with only a log entry.
-                If MMSB = vbNo Then
+                If Answer = vbNo Then
                     'Close experiment file and DSSAT.out file
                     PrintLine(11, "   The cultivar name in the cultivar file is different to ")
                     PrintLine(11, "   that in the in the batch file! Maybe the same code has ")

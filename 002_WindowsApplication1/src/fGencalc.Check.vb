@@ -12,7 +12,7 @@ Partial Friend Class fGencalc
 
         ' The simulator path is taken here, before Geninit runs, and is only tested for existence
         ' after it.
-        Dim FICHECK3 As New System.IO.FileInfo(Simulator)
+        Dim Simulatorinfo As New System.IO.FileInfo(Simulator)
 
         ' The log is closed around Geninit and Gencheck and reopened in Append mode afterwards, so
         ' file number 11 is not held open during those calls and logging resumes at the end of the
@@ -31,7 +31,7 @@ Partial Friend Class fGencalc
         Geninit()
         FileOpen(11, Genlogfile, OpenMode.Append)
 
-        If FICHECK3.Exists = False Then
+        If Simulatorinfo.Exists = False Then
 
             MsgBoxText = "Model not found! Please check the configuration file"
             MsgBox(MsgBoxText, MsgBoxStyle.Information, "Gencalc2")
@@ -97,9 +97,9 @@ Partial Friend Class fGencalc
 
         ' Relative output names resolve against the current directory, so the simulator must write
         ' its files there.
-        Dim FICHECKE As New System.IO.FileInfo("Error.out")
+        Dim Errorinfo As New System.IO.FileInfo("Error.out")
 
-        If FICHECKE.Exists = True Then
+        If Errorinfo.Exists = True Then
             MsgBoxText = "Some error in running the model during check runs! Please review both the Log and the Model output files, and then correct the problem before proceeding to calibration."
             MsgBox(MsgBoxText, MsgBoxStyle.Information, "Gencalc2")
 

@@ -5,7 +5,7 @@ Partial Friend Class fGencalc
     'appropriate files are present
     Private Sub miRun_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles MenuItem28.Click
         ' Exists is read only in the model check further down.
-        Dim myFile As New System.IO.FileInfo(Simulator)
+        Dim Simulatorinfo As New System.IO.FileInfo(Simulator)
         FileOpen(11, Genlogfile, OpenMode.Append)
         PrintLine(11, "  ")
         PrintLine(11, "  CALIBRATION runs started.")
@@ -257,7 +257,7 @@ Partial Friend Class fGencalc
                 Label4.Visible = False
                 ' The model file is only checked after the batch, cultivar and coefficient checks
                 ' have passed.
-                If Not myFile.Exists Then
+                If Not Simulatorinfo.Exists Then
                     MsgBoxText = "Model not found! Please check the configuration file"
                     MsgBox(MsgBoxText, MsgBoxStyle.Information, "Gencalc2")
                     PrintLine(11, "   Simulator not found! Need to check configuration!   ")
