@@ -189,7 +189,7 @@ Partial Friend Class fGencalc
                 Mid(Gcoeffstrini_plustext, 1, 6) = "!START"
 
                 ' With Gcstartadd = 0 this takes the first 30 characters of Cul.
-                Gcnumstr = Mid(Cul, 1, CInt(28 + 2 + Gcstartadd))
+                Gcnumstr = Mid(Cul, 1, 30 + Gcstartadd)
             Else
                 'write unaltered cultivar coefficients
                 PrintLine(2, Culline)

@@ -306,7 +306,7 @@ Partial Class fGencalc
             ' Total runs = Loopnumtotsum × Xfilenum × Econum × (RulerControl + 1) × (RulecControl +
             ' 1). For example, 10 × 2 × 3 × (1 + 1) × (0 + 1) = 120. A zero in any of the first three
             ' factors gives 0.
-            tbxRuns.Text = CStr((((Loopnumtotsum * Xfilenum * Econum) * (RulerControl + 1)) * (RulecControl + 1)))
+            tbxRuns.Text = (((Loopnumtotsum * Xfilenum * Econum) * (RulerControl + 1)) * (RulecControl + 1))
             ' The label and box become visible only after this handler has run.
             Label3.Visible = True
             tbxRuns.Visible = True
