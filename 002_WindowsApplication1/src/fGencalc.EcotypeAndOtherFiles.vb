@@ -263,7 +263,7 @@ Partial Class fGencalc
 
     End Sub
 
-    Private Sub MenuItem17_Click_1(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles MenuItem17.Click
+    Private Sub MenuItem17_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles MenuItem17.Click
         FileOpen(11, Genlogfile, OpenMode.Append)
         Try
             PrintLine(11, " ")
