@@ -221,21 +221,21 @@ Labelx:
     '      convert number as *** and 0.0 to 000.0
     Sub STRING5(ByRef TEMP As String)
         TEMP = LTrim(RTrim(TEMP))
-        Dim J, JKLM, K, L, P As Object
+        Dim J, INTDIGITS, K, L, P As Object
         Dim N As String
         Dim NS As Object
         Dim integral, fractional As String
         Dim IP As Object
         Dim INTEGRAL1 As Object
         Dim E, S As String
-        Dim ENPEP As Object
+        Dim EPOS As Object
         E = "N"
         S = "N"
         ' E marks an exponent. S is set only by a minus that comes after the E, so a leading sign
         ' does not count.
         For J = 1 To Len(TEMP)
             If Mid(TEMP, J, 1) = "E" Then
-                E = "Y" : ENPEP = J
+                E = "Y" : EPOS = J
             End If
             If E = "Y" And Mid(TEMP, J, 1) = "-" Then
                 S = "Y"
@@ -243,25 +243,25 @@ Labelx:
         Next J
         If E = "Y" Then
             ' Reads at most three characters after the E. Val("-02") gives -2.
-            E = Val(Mid(TEMP, ENPEP + 1, 3))
+            E = Val(Mid(TEMP, EPOS + 1, 3))
             K = 0
             ' With no point in the number, the point stands just before the E.
-            L = ENPEP
+            L = EPOS
             fractional = "                             "
-            For J = 1 To ENPEP - 1
+            For J = 1 To EPOS - 1
                 If Mid(TEMP, J, 1) = "." Then L = J Else K = K + 1 : Mid(fractional, K, 1) = Mid(TEMP, J, 1)
             Next J
             fractional = LTrim(RTrim(fractional))
             If S = "Y" Then 'VALUE NUMBER LESS THAN 1
-                JKLM = L - 1
+                INTDIGITS = L - 1
                 ' For "1.5E-02": fractional is "15", L is 2, IP is 2 - 1 = 1, and the result is
                 ' ".015". Only IP values 1 to 3 produce a result.
-                If Val(E) = 0 Then IP = Math.Abs(Val(E)) - JKLM Else IP = Math.Abs(CDbl(E)) - JKLM
+                If Val(E) = 0 Then IP = Math.Abs(Val(E)) - INTDIGITS Else IP = Math.Abs(CDbl(E)) - INTDIGITS
                 'inserted 0 and . infront of integral
                 If IP = 1 Then integral = ".0" & fractional Else If IP = 2 Then integral = ".00" & fractional Else If IP = 3 Then integral = ".000" & fractional
             Else
-                JKLM = L - 1
-                INTEGRAL1 = E + JKLM : P = 0
+                INTDIGITS = L - 1
+                INTEGRAL1 = E + INTDIGITS : P = 0
                 ' "1.5E+02" needs the digits 150: zeros fill up to the point, which follows digit
                 ' INTEGRAL1.
                 If Len(fractional) < INTEGRAL1 Then fractional = fractional & StrDup(CInt(INTEGRAL1 - Len(fractional)), "0")
