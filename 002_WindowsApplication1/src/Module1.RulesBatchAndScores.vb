@@ -153,13 +153,13 @@ CommentCheck:
         FileOpen(10, File(1), OpenMode.Input)
 FindFirst:
         ' A file without an @ line (or an empty one) holds no combinations.
-        Do While Left(Tmp, 1) <> "@" And Not EOF(10)
-            Tmp = LineInput(10)
+        Do While Left(Batchline, 1) <> "@" And Not EOF(10)
+            Batchline = LineInput(10)
         Loop
 
 FindEnd:
-        Do While Left(Tmp, 1) = "!" And Not EOF(10)
-            Tmp = LineInput(10)
+        Do While Left(Batchline, 1) = "!" And Not EOF(10)
+            Batchline = LineInput(10)
         Loop
         Xfilenumtot = 0
         Xfilenum = 0
@@ -173,19 +173,19 @@ NextFarDsn:
         End If
         Do Until EOF(10)
 
-            Tmp = LineInput(10)
+            Batchline = LineInput(10)
 
-            If Left(Tmp, 1) <> "!" Then
+            If Left(Batchline, 1) <> "!" Then
                 ' Only lines with ":\" at characters 2-3, a drive-rooted path, or starting with "/"
                 ' or "./", a Linux path, count as experiment-treatment combinations.
-                If Mid(Tmp, 2, 2) = ":\" Or Left(Tmp, 1) = "/" Or Left(Tmp, 2) = "./" Then
+                If Mid(Batchline, 2, 2) = ":\" Or Left(Batchline, 1) = "/" Or Left(Batchline, 2) = "./" Then
                     ' Xfilenum stops at 999 while Xfilenumtot keeps counting, so later lines
                     ' overwrite Tchoice(999).
                     If Xfilenum < 999 Then
                         Xfilenum = Xfilenum + 1					'Increment count of files
                     End If
                     Xfilenumtot = Xfilenumtot + 1
-                    Echoice(1) = Left(Tmp, 90)
+                    Echoice(1) = Left(Batchline, 90)
                     If Xfilenum = 1 Then
                         Expnum = 1
                         Exp(1) = Echoice(1)
@@ -209,12 +209,12 @@ NextFarDsn:
 
                     ' The key is the 8 characters after the last backslash, the 2 characters at
                     ' m+10 (skipping m+9), and columns 93-102.
-                    Tchoice(Xfilenum) = Mid(Tmp, m + 1, 8) + Mid(Tmp, m + 10, 2) + Mid(Tmp, 93, 10)
-                    u = Mid(Tmp, 93, 10)
+                    Tchoice(Xfilenum) = Mid(Batchline, m + 1, 8) + Mid(Batchline, m + 10, 2) + Mid(Batchline, 93, 10)
+                    u = Mid(Batchline, 93, 10)
                     Call STRING5I(u)
                     If LogWrite = "Y" Then
 
-                        PrintLine(11, "     " & u & "   " & Mid(Tmp, 1, 92))
+                        PrintLine(11, "     " & u & "   " & Mid(Batchline, 1, 92))
                     End If
                 End If
             End If

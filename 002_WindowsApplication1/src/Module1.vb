@@ -84,8 +84,8 @@ Partial Module Module1
     'Message lines
     Public Line As String
 
-    'temporary cul file
-    Public Tmp As String
+    'Line of the batch file being read
+    Public Batchline As String
     'File name
 
 
