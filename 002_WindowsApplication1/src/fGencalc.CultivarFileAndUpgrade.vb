@@ -36,7 +36,7 @@ Partial Friend Class fGencalc
                 ' Ieditor and the file name are joined with no separator, so Ieditor must already end
                 ' with whatever divides the command from its argument.
                 Edit = Ieditor + Genfile
-                Response = Shell(Edit, 1)
+                Response = Shell(Edit, AppWinStyle.NormalFocus)
 
                 PrintLine(11, "  Loading of CULTIVAR file completed.")
                 FileClose(11)
@@ -189,7 +189,7 @@ Partial Friend Class fGencalc
                 Mid(Gcoeffstrini_plustext, 1, 6) = "!START"
 
                 ' With Gcstartadd = 0 this takes the first 30 characters of Cul.
-                Gcnumstr = Mid(Cul, 1, CInt(28 + 2 + Gcstartadd))
+                Gcnumstr = Mid(Cul, 1, 30 + Gcstartadd)
             Else
                 'write unaltered cultivar coefficients
                 PrintLine(2, Culline)
